@@ -1,4 +1,4 @@
-Imports ScadSTAStructure
+Imports UpdateMSExcel.ScadSTAStructure
 
 Namespace UpdateMSExcel
 ''' <summary>

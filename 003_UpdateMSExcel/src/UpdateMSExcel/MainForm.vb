@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.IO.Path
 Imports Microsoft.Win32
 Imports ClientDll
-Imports ScadSTAStructure
+Imports UpdateMSExcel.ScadSTAStructure
 Imports UpdateMSExcel.SIRCADdata
 Imports C1.C1Excel
 Namespace UpdateMSExcel

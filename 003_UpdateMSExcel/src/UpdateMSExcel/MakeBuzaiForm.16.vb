@@ -1,6 +1,6 @@
 Option Strict On
 
-Imports s = ClientDll.ScadTool
+Imports s = UpdateMSExcel.ScadTool
 
 Namespace UpdateMSExcel
 Partial Public Class MakeBuzaiForm

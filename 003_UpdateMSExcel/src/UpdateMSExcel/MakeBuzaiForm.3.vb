@@ -36,7 +36,6 @@ Partial Public Class MakeBuzaiForm
         Dim DanCount As Integer
         Dim DanStart As Integer
 
-        Dim ReadHai As ScadHAIStructure.CommonHAI
         Dim ReadStable As ScadSTAStructure.RCxSTA
         Dim FgoID As Integer
         Dim TmpInsuID As Integer

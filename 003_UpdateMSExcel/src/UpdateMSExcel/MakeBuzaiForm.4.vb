@@ -1,5 +1,5 @@
 Imports System.Math
-Imports ClientDll.SCADACCS
+Imports UpdateMSExcel.SIRCADdata
 Imports ClientDll.SCADPolyStructure
 
 Namespace UpdateMSExcel

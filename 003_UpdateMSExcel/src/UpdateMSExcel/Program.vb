@@ -41,7 +41,7 @@ Public Class Program
         Dim solarCeil() As String = New String(1) {"", "エクセルファイル更新(SS3)"}
         Dim solarName As String = "ArchiCAD.exe"
         Dim ad As FileVersionInfo = FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly.Location)
-        retCode = ScnpHaspCode.ScnpHaspCodeSetAppInfo(ID, apn, ad.FileMajorPart, ad.FileMinorPart, ad.FilePrivatePart, False, appPath, ClientDll.Commons.ProductName, solarName, True)
+        retCode = ScnpHaspCode.ScnpHaspCodeSetAppInfo(ID, apn, ad.FileMajorPart, ad.FileMinorPart, ad.FilePrivatePart, False, appPath, Commons.ProductName, solarName, True)
         ' -1 goes on to the licence request, 2 shows the download dialog, and any other code
         ' returns False with no message.
         If retCode = -1 Then

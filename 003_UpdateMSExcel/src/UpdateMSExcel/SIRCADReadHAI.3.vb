@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports ClientDll.DataDefine
-Imports MyboxLib
+Imports UpdateMSExcel.MyboxLib
 Imports UpdateMSExcel.ScadHAIStructure
 
 Namespace UpdateMSExcel

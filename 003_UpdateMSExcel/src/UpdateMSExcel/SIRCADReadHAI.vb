@@ -2,7 +2,7 @@ Option Explicit On
 Imports C1.C1Excel
 
 Imports System.Math
-Imports MyboxLib
+Imports UpdateMSExcel.MyboxLib
 Imports UpdateMSExcel.ScadTool
 Imports UpdateMSExcel.DataIO
 Imports UpdateMSExcel.SIRCADdata

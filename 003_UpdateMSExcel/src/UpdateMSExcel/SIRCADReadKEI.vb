@@ -1,6 +1,6 @@
 Imports SM
 Imports C1.C1Excel
-Imports MyboxLib
+Imports UpdateMSExcel.MyboxLib
 
 Namespace UpdateMSExcel
 Public Class SIRCADReadKEI

@@ -31,7 +31,12 @@ Public Class ShowURL
 
     Private Sub btOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btOpen.Click
         Dim pathname As String = "http://www.vendor.example/contents/download/scnp/scnpupdate.html"
-        Process.Start(pathname)
+        Try
+            Process.Start(pathname)
+        Catch ex As System.ComponentModel.Win32Exception
+            ' Mono on Linux does not hand a URL to the desktop's opener by itself.
+            Process.Start("xdg-open", pathname)
+        End Try
         Me.Close()
     End Sub
 
