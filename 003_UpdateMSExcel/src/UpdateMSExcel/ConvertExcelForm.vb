@@ -35,18 +35,19 @@ Public Class ConvertExcelForm
 
             ' OK is the default result, and only a False from ReadExcelFile replaces it with
             ' Abort.
-            Me.DialogResult = DialogResult.OK
+            Dim result As DialogResult = DialogResult.OK
 
             'Excelファイルの変換を行う
             If Not (ReadExcelFile()) Then
-                Me.DialogResult = DialogResult.Abort
+                result = DialogResult.Abort
             End If
 
             Me.GuageLbl2.Text = ""
             Me.GuageLbl.Text = ""
-            ' Tag must be "" before this Close call, or FormClosing cancels this close as well and
-            ' the form stays open.
+            ' Tag must be "" before the result is set and this Close call, or FormClosing cancels
+            ' this close as well and the form stays open.
             Me.Tag = ""
+            Me.DialogResult = result
             Me.Close()
 
         End If
@@ -780,15 +781,15 @@ Public Class ConvertExcelForm
                 Call ChangeCellValue(sheet, row, "BASE_strength_reinforcement_main", SS3Datas_Column_RC(Floor)(id).Syukin, RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)    'BASE_鉄筋強度-主筋
                 Call ChangeCellValue(sheet, row, "BASE_strength_reinforcement_2nd_main", SS3Datas_Column_RC(Floor)(id).Syukin, RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)    'BASE_鉄筋強度-2段主筋
 
-                Call ChangeCellValue(sheet, row, "BASE_count_main_X_1st", SS3Datas_Column_RC(Floor)(id).TOP(1).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)           'BASE_本数-主筋-1列(X方向)
-                Call ChangeCellValue(sheet, row, "BASE_count_2nd_main_X_1st", SS3Datas_Column_RC(Floor)(id).TOP(2).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)  'BASE_本数-2段主筋-1列
-                Call ChangeCellValue(sheet, row, "BASE_count_main_X_2nd", SS3Datas_Column_RC(Floor)(id).TOP(3).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)           'BASE_本数-主筋-2列
-                Call ChangeCellValue(sheet, row, "BASE_count_2nd_main_X_2nd", SS3Datas_Column_RC(Floor)(id).TOP(4).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)  'BASE_本数-2段主筋-2列
+                Call ChangeCellValue(sheet, row, "BASE_count_main_X_1st", SS3Datas_Column_RC(Floor)(id).BTM(1).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)           'BASE_本数-主筋-1列(X方向)
+                Call ChangeCellValue(sheet, row, "BASE_count_2nd_main_X_1st", SS3Datas_Column_RC(Floor)(id).BTM(2).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)  'BASE_本数-2段主筋-1列
+                Call ChangeCellValue(sheet, row, "BASE_count_main_X_2nd", SS3Datas_Column_RC(Floor)(id).BTM(3).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)           'BASE_本数-主筋-2列
+                Call ChangeCellValue(sheet, row, "BASE_count_2nd_main_X_2nd", SS3Datas_Column_RC(Floor)(id).BTM(4).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)  'BASE_本数-2段主筋-2列
 
-                Call ChangeCellValue(sheet, row, "BASE_count_main_Y_1st", SS3Datas_Column_RC(Floor)(id).TOP(5).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)           'BASE_本数-主筋-1列(Y方向)
-                Call ChangeCellValue(sheet, row, "BASE_count_2nd_main_Y_1st", SS3Datas_Column_RC(Floor)(id).TOP(6).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)  'BASE_本数-2段主筋-1列
-                Call ChangeCellValue(sheet, row, "BASE_count_main_Y_2nd", SS3Datas_Column_RC(Floor)(id).TOP(7).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)           'BASE_本数-主筋-2列
-                Call ChangeCellValue(sheet, row, "BASE_count_2nd_main_Y_2nd", SS3Datas_Column_RC(Floor)(id).TOP(8).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)  'BASE_本数-2段主筋-2列
+                Call ChangeCellValue(sheet, row, "BASE_count_main_Y_1st", SS3Datas_Column_RC(Floor)(id).BTM(5).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)           'BASE_本数-主筋-1列(Y方向)
+                Call ChangeCellValue(sheet, row, "BASE_count_2nd_main_Y_1st", SS3Datas_Column_RC(Floor)(id).BTM(6).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)  'BASE_本数-2段主筋-1列
+                Call ChangeCellValue(sheet, row, "BASE_count_main_Y_2nd", SS3Datas_Column_RC(Floor)(id).BTM(7).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)           'BASE_本数-主筋-2列
+                Call ChangeCellValue(sheet, row, "BASE_count_2nd_main_Y_2nd", SS3Datas_Column_RC(Floor)(id).BTM(8).ToString(), RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)  'BASE_本数-2段主筋-2列
 
                 'Band
                 Call ChangeCellValue(sheet, row, "BASE_D_reinforcement_band", SS3Datas_Column_RC(Floor)(id).BHKEI, RCS_Dictionary, Floor, grid_start_X, grid_start_Y, False)            'BASE_鉄筋径-帯筋
@@ -1696,6 +1697,7 @@ Public Class ConvertExcelForm
 
         AddDictionary(Str, "START_count_main_bottom_1st", col, RGS_Dictionary)          'START_本数-主筋-bottom-1列
         AddDictionary(Str, "START_count_2nd_main_bottom_1st", col, RGS_Dictionary)      'START_本数-2段主筋-bottom-1列
+        AddDictionary(Str, "START_count_main_bottom_2nd", col, RGS_Dictionary)          'START_本数-主筋-bottom-2列
         AddDictionary(Str, "START_count_2nd_main_bottom_2nd", col, RGS_Dictionary)      'START_本数-2段主筋-bottom-2列
         AddDictionary(Str, "START_count_main_bottom_3rd", col, RGS_Dictionary)          'START_本数-主筋-bottom-3列
         AddDictionary(Str, "START_count_2nd_main_bottom_3rd", col, RGS_Dictionary)      'START_本数-2段主筋-bottom-3列
@@ -1720,6 +1722,7 @@ Public Class ConvertExcelForm
 
         AddDictionary(Str, "CENTER_count_main_bottom_1st", col, RGS_Dictionary)         'CENTER_本数-主筋-bottom-1列
         AddDictionary(Str, "CENTER_count_2nd_main_bottom_1st", col, RGS_Dictionary)     'CENTER_本数-2段主筋-bottom-1列
+        AddDictionary(Str, "CENTER_count_main_bottom_2nd", col, RGS_Dictionary)         'CENTER_本数-主筋-bottom-2列
         AddDictionary(Str, "CENTER_count_2nd_main_bottom_2nd", col, RGS_Dictionary)     'CENTER_本数-2段主筋-bottom-2列
         AddDictionary(Str, "CENTER_count_main_bottom_3rd", col, RGS_Dictionary)         'CENTER_本数-主筋-bottom-3列
         AddDictionary(Str, "CENTER_count_2nd_main_bottom_3rd", col, RGS_Dictionary)     'CENTER_本数-2段主筋-bottom-3列
@@ -1745,6 +1748,7 @@ Public Class ConvertExcelForm
 
         AddDictionary(Str, "END_count_main_bottom_1st", col, RGS_Dictionary)            'END-後_本数-主筋-bottom-1列
         AddDictionary(Str, "END_count_2nd_main_bottom_1st", col, RGS_Dictionary)        'END-後_本数-2段主筋-bottom-1列
+        AddDictionary(Str, "END_count_main_bottom_2nd", col, RGS_Dictionary)            'END-後_本数-主筋-bottom-2列
         AddDictionary(Str, "END_count_2nd_main_bottom_2nd", col, RGS_Dictionary)        'END-後_本数-2段主筋-bottom-2列
         AddDictionary(Str, "END_count_main_bottom_3rd", col, RGS_Dictionary)            'END-後_本数-主筋-bottom-3列
         AddDictionary(Str, "END_count_2nd_main_bottom_3rd", col, RGS_Dictionary)        'END-後_本数-2段主筋-bottom-3列

@@ -21,14 +21,15 @@ Public Class GetMaterialsForm
             GuageLbl.Text = ""
 
             '以下、メイン処理 ．．．
-            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Dim result As DialogResult = Windows.Forms.DialogResult.OK
             If GetMaterials() = False Then
-                Me.DialogResult = Windows.Forms.DialogResult.Abort
+                result = Windows.Forms.DialogResult.Abort
             End If
             GuageLbl.Text = ""
-            ' Tag must be empty before Close, because FormClosing cancels any close while Tag
-            ' holds a value.
+            ' Tag must be empty before the result is set and the form closed, because FormClosing
+            ' cancels any close while Tag holds a value.
             Me.Tag = ""
+            Me.DialogResult = result
             Me.Close()
         End If
     End Sub

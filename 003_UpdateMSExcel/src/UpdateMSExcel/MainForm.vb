@@ -33,9 +33,11 @@ Public Class MainForm
         'テンポラリフォルダの取得
         tempFolder = My.Computer.FileSystem.SpecialDirectories.Temp
 
-        ' fpath is built by plain concatenation, so the folder must end in a backslash.
-        If Strings.Right(tempFolder, 1) <> "\" Then
-            tempFolder &= "\"
+        ' fpath is built by plain concatenation, so the folder must end in a separator: the
+        ' system's own, since Mono's process start drops the backslashes of the link program's
+        ' arguments.
+        If Strings.Right(tempFolder, 1) <> Path.DirectorySeparatorChar Then
+            tempFolder &= Path.DirectorySeparatorChar
         End If
     End Sub
 
@@ -293,7 +295,7 @@ Public Class MainForm
         fpath = tempFolder & "UPD-MSEDoOption.tmp"
         ' GetDirectoryName gives no trailing separator, so one is added; C:\Data\model.csv gives
         ' "C:\Data\" and OutJobPath "model".
-        inpath = System.IO.Path.GetDirectoryName(Me.tbCSV.Text) & "\"
+        inpath = System.IO.Path.GetDirectoryName(Me.tbCSV.Text) & Path.DirectorySeparatorChar
         OutJobPath = System.IO.Path.GetFileNameWithoutExtension(Me.tbCSV.Text)
         AppName = ""
 

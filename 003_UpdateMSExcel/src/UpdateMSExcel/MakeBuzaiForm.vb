@@ -141,18 +141,19 @@ Partial Public Class MakeBuzaiForm
             GuageLbl.Text = ""
             GuageLbl2.Text = ""
 
-            ' On a modal form, setting DialogResult requests a close. FormClosing blocks that
-            ' close until Tag is cleared below.
-            Me.DialogResult = Windows.Forms.DialogResult.OK
+            ' On a modal form, setting DialogResult requests a close, which FormClosing refuses
+            ' while Tag is set, so the result is set only once Tag is cleared below.
+            Dim result As DialogResult = Windows.Forms.DialogResult.OK
 
             If MakeBuzai() = False Then
-                Me.DialogResult = Windows.Forms.DialogResult.Abort
+                result = Windows.Forms.DialogResult.Abort
             End If
 
             GuageLbl2.Text = ""
             GuageLbl.Text = ""
-            ' Tag must be cleared before Close, or FormClosing cancels the close.
+            ' Tag must be cleared before the result and Close, or FormClosing cancels the close.
             Me.Tag = ""
+            Me.DialogResult = result
             Me.Close()
         End If
     End Sub

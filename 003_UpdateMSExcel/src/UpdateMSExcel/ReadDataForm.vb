@@ -10,6 +10,7 @@ Public Class ReadDataForm
     ''' the "Init" state starts the read; any other state just clears the tag and closes.
     ''' </summary>
     Private Sub ConvForm_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+        Dim result As DialogResult = Me.DialogResult
         If Me.Tag.ToString = "Init" Then
             Me.BringToFront()
             Me.Refresh()
@@ -22,15 +23,17 @@ Public Class ReadDataForm
             GuageLbl.Text = ""
             ' Preset to OK and lowered to Abort only when a step fails, so OK means every step
             ' succeeded.
-            Me.DialogResult = DialogResult.OK
+            result = DialogResult.OK
             Dim bRtn As Boolean = ReadSircadData()
             If bRtn = False Then
-                Me.DialogResult = DialogResult.Abort
+                result = DialogResult.Abort
             End If
         End If
         GuageLbl.Text = ""
-        ' Tag must be empty before Close, otherwise FormClosing cancels it.
+        ' Tag must be empty before the result is set and the form closed, otherwise FormClosing
+        ' cancels the close (and Mono, which closes when DialogResult is set, drops the result).
         Me.Tag = ""
+        Me.DialogResult = result
         Me.Close()
     End Sub
 
@@ -137,7 +140,7 @@ end_Read:
         If (SIRCADReadSTA.Access3FFsta() <> 0) _
         AndAlso (SIRCADReadSTA.Access3KUIinp() <> 0) _
         AndAlso (SIRCADReadSTA.Access3RCsta(0, SIRCADdata.RCpoi, SIRCADdata.RCsta) <> 0) _
-        AndAlso (SIRCADReadSTA.Access3RCsta(2, SIRCADdata.RCpoi, SIRCADdata.FCCsta) <> 0) _
+        AndAlso (SIRCADReadSTA.Access3RCsta(2, SIRCADdata.FCCpoi, SIRCADdata.FCCsta) <> 0) _
         AndAlso (SIRCADReadSTA.Access3RCsta(1, SIRCADdata.RPpoi, SIRCADdata.RPsta) <> 0) _
         AndAlso (SIRCADReadSTA.Access3SCsta(0, SIRCADdata.SCpoi, SIRCADdata.SCsta) <> 0) _
         AndAlso (SIRCADReadSTA.Access3SCsta(1, SIRCADdata.SPpoi, SIRCADdata.SPsta) <> 0) _

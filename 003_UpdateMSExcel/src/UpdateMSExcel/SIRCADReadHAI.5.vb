@@ -80,7 +80,7 @@ Partial Public Class SIRCADReadHAI
                             KOREChai(i) = 0
                             SIRCADdata.HBRAhaiInfo(i).RecNum = KOREChai(i)
                             SIRCADdata.HBRAhaiInfo(i).HeadRec = KOREClong(i)
-                            iPos = (i - 1) * 6 + 1
+                            iPos = i * 6 + 1
                             Dim RecNum As Int16 = SIRCADdata.HBRAhaiInfo(i).RecNum
                             ' FilePut changes the input file itself. The entry is written as a
                             ' 2-byte count followed by a 4-byte head record, which matches the
@@ -408,7 +408,7 @@ Partial Public Class SIRCADReadHAI
                             KOREChai(i) = 0
                             SIRCADdata.WWThaiInfo(i).RecNum = KOREChai(i)
                             SIRCADdata.WWThaiInfo(i).HeadRec = KOREClong(i)
-                            iPos = (i - 1) * 6 + 1
+                            iPos = i * 6 + 1
                             Dim RecNum As Int16 = SIRCADdata.WWThaiInfo(i).RecNum
                             FilePut(fNum, RecNum, iPos) : iPos += 2
                             Dim HeadRec As Integer = SIRCADdata.WWThaiInfo(i).HeadRec

@@ -1,0 +1,33 @@
+Imports System.Reflection
+Imports UpdateMSExcel
+
+''' <summary>The job is read through ReadDataForm's readers and its members built by MakeBuzaiForm,
+''' as MainForm hands a job path on (Convert_SircadData); no workbook is given, so the run stops
+''' before the sheets.</summary>
+Public Class JobTests
+    <Fact>
+    Public Sub ReadersAndBuildersFileTheColumnAndGirder()
+        Dim job As New TestJob()
+        GetType(MainForm).GetMethod("InitData", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
+        MainForm.VBLnkpath = Path.Combine(Path.GetDirectoryName(GetType(MainForm).Assembly.Location), "bin", "AC21UEVBLnk.exe")
+        Commons.ExcelPath = ""
+        Using dialogs As New Dialogs(Sub(f, text) If f.GetType().Name = "MessageBoxForm" Then Dialogs.Click(f, "OK"))
+            MainForm.Convert_SircadData(job.JobPath)
+        End Using
+        Assert.Equal(600.0F, ExcelData.SS3Datas_Column_RC("1FL")("C1").Dx)
+        Assert.Equal(800.0F, ExcelData.SS3Datas_Girder_RC("2FL")("G1").CDD)
+        Assert.Equal("SSC鉄骨柱-H形鋼(X)400*200* 8.0*13.0", ExcelData.SS3Datas_Column_S("1FL")("SC1").ProfileName)
+        Assert.Equal("C1", ExcelData.SS3Datas_Column_Grid("1FL-X1-Y1"))
+        Assert.Equal("G1", ExcelData.SS3Datas_Girder_Grid("2FL-X1-X2-Y1-Y1"))
+
+        ' The FCC section list does not wipe the RC column list read before it.
+        Assert.Equal(1, SIRCADdata.RCpoi.Num)
+        Assert.Equal("C1", SIRCADdata.RCpoi.Fugo(1))
+        ' A blank floor entry (count 8224) is written back as 0 at its own place in the header.
+        For Each key As String In {"HBRAHAI_1", "WWTHAI_1"}
+            Dim header() As Byte = File.ReadAllBytes(Path.Combine(job.Job, key & ".job"))
+            Assert.Equal({0S, 0S, 0S}, {BitConverter.ToInt16(header, 0), BitConverter.ToInt16(header, 6), BitConverter.ToInt16(header, 12)})
+            Assert.Equal({5, 1}, {BitConverter.ToInt32(header, 2), BitConverter.ToInt32(header, 8)})
+        Next
+    End Sub
+End Class
