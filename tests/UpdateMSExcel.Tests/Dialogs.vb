@@ -36,9 +36,12 @@ Friend NotInheritable Class Dialogs
 
     ''' <summary>Clicks the button of the form whose name or text is given.</summary>
     Public Shared Sub Click(ByVal f As Form, ByVal button As String)
-        Dim found As Button = All(f).OfType(Of Button)().First(Function(b) b.Name = button OrElse b.Text = button)
-        found.PerformClick()
+        Find(Of Button)(f, Function(b) b.Name = button OrElse b.Text = button).PerformClick()
     End Sub
+
+    Public Shared Function Find(Of T As Control)(ByVal f As Form, ByVal match As Func(Of T, Boolean)) As T
+        Return All(f).OfType(Of T)().First(match)
+    End Function
 
     Private Shared Function All(ByVal c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(All(x)))

@@ -58,4 +58,25 @@ Public Class JourneyTests
         Assert.StartsWith("***** エクセルファイルの更新(SS3) 変換完了", log.Last())
         Assert.Contains(" 値の更新 :       【柱】の【躯体寸法1】の値を【500】から【600.000】に変更しました。 (5行目, フロア=1FL, X軸 = X1, Y軸 = Y1)", log)
     End Sub
+
+    <Fact>
+    Public Sub UpdateStopsWithAMessageOnEachPathMainFormChecks()
+        Dim job As New TestJob()
+        Assert.Contains("MessageBoxForm: 指定されたCSVファイルが見つかりませんでした。", Run(job.Csv & ".gone", job.Book, AddressOf Answer))
+        Assert.Contains("MessageBoxForm: 指定されたエクセルファイルが見つかりませんでした。", Run(job.Csv, job.Book & ".gone", AddressOf Answer))
+        Using held As New FileStream(job.Book, FileMode.Open, FileAccess.Read, FileShare.None)
+            Assert.Contains("MessageBoxForm: エクセルファイルにアクセスできません。" & vbLf & "ファイルを開いている場合は閉じてから実行してください。",
+                            Run(job.Csv, job.Book, AddressOf Answer))
+        End Using
+        ' A CSV with no job folder of its name beside it: the link program writes no job path.
+        Dim other As String = Path.Combine(job.Folder, "other.csv")
+        File.WriteAllText(other, "")
+        Assert.Contains("MessageBoxForm: CSVの読み込みに失敗しました", Run(other, job.Book, AddressOf Answer))
+
+        ' The paths of the last run are shown at the next start.
+        Using main As New MainForm()
+            main.Show()
+            Assert.Equal({other, job.Book}, {main.Controls.Find("tbCSV", True)(0).Text, main.Controls.Find("tbExcel", True)(0).Text})
+        End Using
+    End Sub
 End Class

@@ -41,9 +41,10 @@ Public Class LogForm
             OutFPATH = SaveDlg.FileName
             If OutFPATH <> "" Then
                 ' An existing file is sent to the Recycle Bin rather than overwritten, so the
-                ' previous log stays recoverable.
+                ' previous log stays recoverable. FileIO's DeleteFile is called directly, since
+                ' Mono's My.Computer.FileSystem.DeleteFile looks for a folder of that name.
                 If My.Computer.FileSystem.FileExists(OutFPATH) Then
-                    My.Computer.FileSystem.DeleteFile(OutFPATH, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
+                    Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(OutFPATH, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
                 End If
 
                 '出力
