@@ -7,9 +7,12 @@ dotnet build tests/UpdateMSExcel.Tests/UpdateMSExcel.Tests.vbproj -nologo -v q
 source tests/display.sh
 out=tests/UpdateMSExcel.Tests/bin/Debug/net48
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
-mono "$runner" "$out/UpdateMSExcel.Tests.dll" -noappdomain -xml "$out/results.xml" || true
+rm -f "$out/results.xml"
+timeout 1200 mono "$runner" "$out/UpdateMSExcel.Tests.dll" -noappdomain -xml "$out/results.xml" || true
 python3 - "$out/results.xml" <<'PY'
-import sys, xml.etree.ElementTree as ET
+import os, sys, xml.etree.ElementTree as ET
+if not os.path.exists(sys.argv[1]):
+    sys.exit(print("0 passed, 0 failed") or 1)  # the runner hung or crashed
 a = ET.parse(sys.argv[1]).getroot().find("assembly")
 total, failed = int(a.get("total")), int(a.get("failed")) + int(a.get("errors"))
 print(f"{total - failed - int(a.get('skipped'))} passed, {failed} failed")

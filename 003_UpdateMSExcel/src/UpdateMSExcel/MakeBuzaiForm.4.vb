@@ -1,6 +1,6 @@
 Imports System.Math
 Imports UpdateMSExcel.SIRCADdata
-Imports ClientDll.SCADPolyStructure
+Imports UpdateMSExcel.ScadPolyStructure
 
 Namespace UpdateMSExcel
 Partial Public Class MakeBuzaiForm
