@@ -20,6 +20,12 @@ Public Class JobTests
         Assert.Equal("C1", ExcelData.SS3Datas_Column_Grid("1FL-X1-Y1"))
         Assert.Equal("G1", ExcelData.SS3Datas_Girder_Grid("2FL-X1-X2-Y1-Y1"))
 
+        ' The mark-conversion log, by member kind from index 1; unknown kinds are left out.
+        Assert.True(Commons.ConvFugoFlag)
+        Assert.Equal({"1FL", "C1", "1C1"}, {Commons.ConvFugo.CCC(1).Z, Commons.ConvFugo.CCC(1).sirFugo, Commons.ConvFugo.CCC(1).orgFugo})
+        Assert.Equal(2, Commons.ConvFugo.GGG.Length)
+        Assert.Equal(1, Commons.ConvFugo.FFF.Length)
+
         ' The FCC section list does not wipe the RC column list read before it.
         Assert.Equal(1, SIRCADdata.RCpoi.Num)
         Assert.Equal("C1", SIRCADdata.RCpoi.Fugo(1))

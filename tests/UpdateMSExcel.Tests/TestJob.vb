@@ -41,6 +41,7 @@ Friend NotInheritable Class TestJob
         Text("KEI001", "test job", "2", "1", "1", "0", "1", "0", "1", "0")   ' type, spans X Y, floors, base floor, GL
         Text("KEI002", "6000", "6000", "3500")
         Text("DW-TNAME", "1FL", "2FL", "X1", "X2", "Y1", "Y2")
+        Text("FUGOLOG", "CCC,1FL,C1,1C1", "GGG,2FL,G1,2G1", "XXX,1FL,A,B")   ' kind, floor, SIRCAD mark, original mark
 
         ' RC column section list: 256-byte records.
         Text("CCCPOI", "1", "C1", "5")
