@@ -147,31 +147,31 @@ Friend NotInheritable Class TestJob
         Private ReadOnly _data As New List(Of Byte)
 
         Public Function S(ByVal value As String, ByVal width As Integer) As Rec
-            _data.AddRange(Encoding.ASCII.GetBytes(value.PadRight(width)))
-            Return Me
+            Return Add({Encoding.ASCII.GetBytes(value.PadRight(width))})
         End Function
 
         Public Function I16(ParamArray values() As Short) As Rec
-            For Each v As Short In values : _data.AddRange(BitConverter.GetBytes(v)) : Next
-            Return Me
+            Return Add(values.Select(Function(v) BitConverter.GetBytes(v)))
         End Function
 
         Public Function I32(ByVal value As Integer) As Rec
-            _data.AddRange(BitConverter.GetBytes(value))
-            Return Me
+            Return Add({BitConverter.GetBytes(value)})
         End Function
 
         Public Function F32(ParamArray values() As Single) As Rec
-            For Each v As Single In values : _data.AddRange(BitConverter.GetBytes(v)) : Next
-            Return Me
+            Return Add(values.Select(Function(v) BitConverter.GetBytes(v)))
         End Function
 
         Public Function F64(ParamArray values() As Double) As Rec
-            For Each v As Double In values : _data.AddRange(BitConverter.GetBytes(v)) : Next
+            Return Add(values.Select(Function(v) BitConverter.GetBytes(v)))
+        End Function
+
+        Private Function Add(ByVal fields As IEnumerable(Of Byte())) As Rec
+            For Each field As Byte() In fields : _data.AddRange(field) : Next
             Return Me
         End Function
 
-        ''' <summary>Fills with zeros up to the next multiple of size.</summary>
+        ''' <summary>Fills with zeros up to the next multiple of size (a whole size when still empty).</summary>
         Public Function Pad(ByVal size As Integer) As Rec
             Do While _data.Count Mod size <> 0 OrElse _data.Count = 0
                 _data.Add(0)
