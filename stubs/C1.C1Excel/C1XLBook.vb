@@ -121,7 +121,9 @@ Namespace C1.C1Excel
                 If value Is Nothing Then
                     Create().SetBlank()
                 ElseIf TypeOf value Is String Then
-                    Create().SetCellValue(CStr(value))
+                    Dim c As ICell = Create()
+                    c.SetBlank()
+                    c.SetCellValue(CStr(value))
                 Else
                     Create().SetCellValue(CDbl(value))
                 End If
