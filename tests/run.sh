@@ -8,7 +8,11 @@ source tests/display.sh
 out=tests/UpdateMSExcel.Tests/bin/Debug/net48
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 rm -f "$out/results.xml"
-timeout 1200 mono "$runner" "$out/UpdateMSExcel.Tests.dll" -noappdomain -xml "$out/results.xml" || true
+# The runner gets a HOME of its own, so Mono's dialog state and registry start from their defaults
+# on every run and the user's ~/.mono is left alone.
+home=$(mktemp -d)
+HOME="$home" timeout 1200 mono "$runner" "$out/UpdateMSExcel.Tests.dll" -noappdomain -xml "$out/results.xml" || true
+rm -rf "$home"
 python3 - "$out/results.xml" <<'PY'
 import os, sys, xml.etree.ElementTree as ET
 if not os.path.exists(sys.argv[1]):
