@@ -345,7 +345,7 @@ namespace App
                         // Flushing happens before the new Prev row is added, so the previous
                         // item's rows stay separate from the new one; on the first Prev section
                         // nothing has been collected yet.
-                        if (Prev_Def_Mapping1.Count > 0)
+                        if (Prev_Def_Mapping1.Count > 0 && Prev_Def_Mapping2.Count > 0)
                         {
                             // 파일에서 맨 처음 것(Definition)
                             string strTemp13 = Prev_Def_Mapping2.Values.First();
