@@ -324,6 +324,7 @@ namespace App
                 double num4;
                 int k = 10;
                 int rowSize = 0;
+                int skipped = 0;
                 bool isHit;
                 do
                 {
@@ -337,14 +338,14 @@ namespace App
 
                     // Reading stops at the first row whose column k (10) is empty; rows are read
                     // from row 2 downward.
-                    if ((sheet[2 + rowSize, k].Text == null) || (sheet[2 + rowSize, k].Text == ""))
+                    if ((sheet[2 + rowSize + skipped, k].Text == null) || (sheet[2 + rowSize + skipped, k].Text == ""))
                     {
                         break;
                     }
 
                     test = null;
 
-                    typeText = sheet[2 + rowSize, k + 1].Text;
+                    typeText = sheet[2 + rowSize + skipped, k + 1].Text;
                     if (typeText.Contains((string)StringDecoder.DecodeText1740Len2()))
                     {
                         if (typeText.StartsWith((string)StringDecoder.DecodeText510Len12()))
@@ -499,20 +500,24 @@ namespace App
                     if (isHit)
                     {
                         string writeData = (string)StringDecoder.DecodeText2660Len62();
-                        test = String.Format(writeData, sheet[2 + rowSize, k].Text, typeText, flag, kindName, num1, num2, num3, num4);
+                        test = String.Format(writeData, sheet[2 + rowSize + skipped, k].Text, typeText, flag, kindName, num1, num2, num3, num4);
 
-                        // rowSize counts only hit rows but is also the row offset, so a
-                        // non-matching row does not advance the offset.
+                        // rowSize counts only hit rows; the row offset is rowSize plus the
+                        // number of skipped non-matching rows.
                         rowSize += 1;
 
                         // Keys are sheet name plus 1-based count; Add throws if tagDict already
                         // holds that key.
                         tagDict.Add(SheetName + rowSize, test);
-
-                        // After a non-matching row test stays null, which ends the loop even if
-                        // later rows hold data.
-                        test = sheet[2 + rowSize, 1].Text;
                     }
+                    else
+                    {
+                        skipped += 1;
+                    }
+
+                    // A non-matching row is skipped; reading ends at the first row whose column 1
+                    // is empty.
+                    test = sheet[2 + rowSize + skipped, 1].Text;
                 } while (test != null);
 
                 int a1 = rowSize;
@@ -575,8 +580,8 @@ namespace App
                         // Builds the header line from row 1, separating names after the first; it
                         // stops when the next column is empty, so at least column 1 is always
                         // read.
-                        ankenName = ankenName + test + (string)sheet[1, columnCounter].Value;
-                    } while ((string)sheet[1, 1 + columnCounter].Value != null);
+                        ankenName = ankenName + test + sheet[1, columnCounter].Value;
+                    } while (sheet[1, 1 + columnCounter].Value != null);
 
                     // columnCounter becomes the zero-based index of the last header column, so the
                     // row loop below covers columns 1..last inclusive.
@@ -591,14 +596,14 @@ namespace App
                         {
                             // Each row ends with a trailing separator, and a null cell contributes
                             // nothing.
-                            data = data + (string)sheet[2 + rowCounter, 1 + j1].Value + commaStr;
+                            data = data + sheet[2 + rowCounter, 1 + j1].Value + commaStr;
                         }
                         rowCounter += 1;
                         // Keys must be unique across calls sharing tagDict, or Add throws.
                         tagDict.Add(SheetName + rowCounter, data);
                         // The data loop ends at the first row whose column 1 is empty; at least
                         // one row (row 2) is always emitted.
-                        data = (string)sheet[2 + rowCounter, 1].Value;
+                        data = sheet[2 + rowCounter, 1].Value != null ? sheet[2 + rowCounter, 1].Value.ToString() : null;
                     } while (data != null);
 
                     int rowSize = rowCounter;
