@@ -163,6 +163,7 @@ namespace App
 			sheetCloseButton.TabIndex = 15;
 			sheetCloseButton.Text = StringDecoder.DecodeText1476Len6();
 			sheetCloseButton.UseVisualStyleBackColor = true;
+			sheetCloseButton.Click += CloseButton_Click;
 			sheetResetButton.Location = new System.Drawing.Point(420, 122);
 			sheetResetButton.Name = StringDecoder.DecodeText1360Len14();
 			sheetResetButton.Size = new System.Drawing.Size(75, 23);
