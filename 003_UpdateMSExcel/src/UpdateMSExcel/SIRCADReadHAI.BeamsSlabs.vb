@@ -45,7 +45,7 @@ Partial Public Class SIRCADReadHAI
                     Dim BR As Long
                     Dim I As Integer
                     For I = 0 To SIRCADdata.Nspz + 1
-                        BR = I * 6 + 1
+                        BR = I * KORECxHAITIxLEN + 1
                         SIRCADdata.GGThaiInfo(I).RecNum = ScadTool.FileGetInteger(Strm, BR)
                         SIRCADdata.GGThaiInfo(I).HeadRec = ScadTool.FileGetLong(Strm, BR)
 
@@ -64,7 +64,7 @@ Partial Public Class SIRCADReadHAI
                             SIRCADdata.GGThaiInfo(I).RecNum = DWKG(I)
                             SIRCADdata.GGThaiInfo(I).HeadRec = IDA(I)
                             ' ヘッダ情報を更新
-                            BR = I * 6 + 1
+                            BR = I * KORECxHAITIxLEN + 1
                             Dim Wdata As Short
                             Wdata = SIRCADdata.GGThaiInfo(I).RecNum
                             FilePut(Strm, Wdata, BR)
@@ -75,7 +75,7 @@ Partial Public Class SIRCADReadHAI
                             BR = BR + 4
                         End If
                         For I2 = 1 To DWKG(I)
-                            ID = 512 + (IDA(I) + I2 - 2) * 128 + 1
+                            ID = 512 + (IDA(I) + I2 - 2) * GGTxHAITIxLEN + 1
                             SIRCADdata.GGThai(I, I2).Fugo = MyboxLib.NoSpc(ScadTool.FileGetString(Strm, 32, ID, True))
                             SIRCADdata.GGThai(I, I2).STX = ScadTool.FileGetInteger(Strm, ID)
                             SIRCADdata.GGThai(I, I2).STY = ScadTool.FileGetInteger(Strm, ID)
@@ -205,7 +205,7 @@ Partial Public Class SIRCADReadHAI
                 For I = 0 To SIRCADdata.Nspz + 1
                     ' レコードアドレス
                     Dim BR As Long
-                    BR = I * 6 + 1
+                    BR = I * KORECxHAITIxLEN + 1
                     CustRec.RecNum = ScadTool.FileGetInteger(strm, BR)
                     CustRec.HeadRec = ScadTool.FileGetLong(strm, BR)
                     SIRCADdata.KOBAnum(I) = CustRec.RecNum
@@ -240,7 +240,7 @@ Partial Public Class SIRCADReadHAI
                         CustRec.HeadRec = KOBAIDA(J)
                         ' ヘッダ情報を更新
                         Dim BR As Long
-                        BR = J * 6 + 1
+                        BR = J * KORECxHAITIxLEN + 1
                         Dim Wdata As Short
                         Wdata = CustRec.RecNum
                         FilePut(strm, Wdata, BR)
@@ -256,7 +256,7 @@ Partial Public Class SIRCADReadHAI
                     For K = 1 To SIRCADdata.KOBAnum(J)
                         ' レコードアドレス
                         Dim BR As Long
-                        BR = 512 + (KOBAIDA(J) + K - 2) * 96 + 1
+                        BR = 512 + (KOBAIDA(J) + K - 2) * KOBTxHAITIxLEN + 1
 
                         SIRCADdata.KOBAhai(J, K).FUGO = MyboxLib.NoSpc(ScadTool.FileGetString(strm, 32, BR, True))
 
@@ -368,7 +368,7 @@ Partial Public Class SIRCADReadHAI
                 For I = 0 To SIRCADdata.Nspz + 1
                     ' レコードアドレス
                     Dim BR As Long
-                    BR = I * 6 + 1
+                    BR = I * KORECxHAITIxLEN + 1
                     CustRec.RecNum = ScadTool.FileGetInteger(strm, BR)
                     CustRec.HeadRec = ScadTool.FileGetLong(strm, BR)
                     SIRCADdata.SLABnum(I) = CustRec.RecNum
@@ -397,7 +397,7 @@ Partial Public Class SIRCADReadHAI
                         CustRec.HeadRec = SLBIDA(J)
                         ' ヘッダ情報を更新
                         Dim BR As Long
-                        BR = J * 6 + 1
+                        BR = J * KORECxHAITIxLEN + 1
                         Dim Wdata As Short
                         Wdata = CustRec.RecNum
                         FilePut(strm, Wdata, BR)
@@ -413,7 +413,7 @@ Partial Public Class SIRCADReadHAI
                     For K = 1 To SIRCADdata.SLABnum(J)
                         ' レコードアドレス
                         Dim BR As Long
-                        BR = 512 + (SLBIDA(J) + K - 2) * 160 + 1
+                        BR = 512 + (SLBIDA(J) + K - 2) * SLABxHAITIxLEN + 1
 
                         ' Initialize SLAB Structure
                         SIRCADdata.SLABhai(J, K).Initialize()

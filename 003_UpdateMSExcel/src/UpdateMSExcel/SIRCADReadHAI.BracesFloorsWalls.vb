@@ -57,7 +57,7 @@ Partial Public Class SIRCADReadHAI
                         ' Header entries are 6 bytes each, a count and then a head record,
                         ' starting at byte 1. Entry 0 is read here, but the record loop starts at
                         ' level 1.
-                        iPos = i * 6 + 1
+                        iPos = i * KORECxHAITIxLEN + 1
                         SIRCADdata.HBRAhaiInfo(i).RecNum = ScadTool.FileGetInteger(fNum, iPos)
                         SIRCADdata.HBRAhaiInfo(i).HeadRec = ScadTool.FileGetLong(fNum, iPos)
                         KOREChai(i) = SIRCADdata.HBRAhaiInfo(i).RecNum
@@ -80,7 +80,7 @@ Partial Public Class SIRCADReadHAI
                             KOREChai(i) = 0
                             SIRCADdata.HBRAhaiInfo(i).RecNum = KOREChai(i)
                             SIRCADdata.HBRAhaiInfo(i).HeadRec = KOREClong(i)
-                            iPos = i * 6 + 1
+                            iPos = i * KORECxHAITIxLEN + 1
                             Dim RecNum As Int16 = SIRCADdata.HBRAhaiInfo(i).RecNum
                             ' FilePut changes the input file itself. The entry is written as a
                             ' 2-byte count followed by a 4-byte head record, which matches the
@@ -96,7 +96,7 @@ Partial Public Class SIRCADReadHAI
                             ' Records are 96 bytes each and follow a 512-byte header. HeadRec is
                             ' the 1-based number of the level's first record. Example: HeadRec 3
                             ' and j 2 give 512 + (3 + 2 - 2) * 96 + 1 = 801.
-                            Dim wRecGet As Long = 512 + ((KOREClong(i) + j - 2) * 96) + 1
+                            Dim wRecGet As Long = 512 + ((KOREClong(i) + j - 2) * HBRAxHAITIxLEN) + 1
 
                             ' Each read advances wRecGet, so these reads must stay in the order of
                             ' the record layout.
@@ -190,7 +190,7 @@ Partial Public Class SIRCADReadHAI
                                 ' Floor records are fixed 64-byte slots addressed by the 1-based
                                 ' index from IndNode, with no header in front. Example: index 3
                                 ' gives (3 - 1) * 64 + 1 = 129.
-                                iPos = (ScadTool.IndNode(i, j, k) - 1) * 64 + 1
+                                iPos = (ScadTool.IndNode(i, j, k) - 1) * YUKAxHAITIxLEN + 1
 
                                 With SIRCADdata.YUKAhai(i, j, k)
 
@@ -276,7 +276,7 @@ Partial Public Class SIRCADReadHAI
                             For kx = 0 To SIRCADdata.Nspx + 1
                                 ' Wall records are 64-byte slots addressed by the 1-based index
                                 ' from GhiRec. Example: index 2 gives byte 65.
-                                iPos = (ScadTool.GhiRec(kx, ky, kz, ksw) - 1) * 64 + 1
+                                iPos = (ScadTool.GhiRec(kx, ky, kz, ksw) - 1) * KABExHAITIxLEN + 1
 
                                 With SIRCADdata.KABEhai(kx, ky, kz, ksw)
                                     ' Each read advances iPos, so the field order must follow the
@@ -303,7 +303,7 @@ Partial Public Class SIRCADReadHAI
 
                         For kx = 1 To SIRCADdata.Nspx + 1
                             For ky = 0 To SIRCADdata.Nspy + 1
-                                iPos = (ScadTool.GhiRec(kx, ky, kz, ksw) - 1) * 64 + 1
+                                iPos = (ScadTool.GhiRec(kx, ky, kz, ksw) - 1) * KABExHAITIxLEN + 1
 
                                 With SIRCADdata.KABEhai(kx, ky, kz, ksw)
                                     .FUGO = MyboxLib.NoSpc(ScadTool.FileGetString(fNum, 32, iPos, True))      ' 符号
@@ -390,7 +390,7 @@ Partial Public Class SIRCADReadHAI
                     maxRec = 0
                     'KOREC
                     For i = 0 To SIRCADdata.Nspz + 1
-                        iPos = i * 6 + 1
+                        iPos = i * KORECxHAITIxLEN + 1
                         SIRCADdata.WWThaiInfo(i).RecNum = ScadTool.FileGetInteger(fNum, iPos)
                         SIRCADdata.WWThaiInfo(i).HeadRec = ScadTool.FileGetLong(fNum, iPos)
                         KOREChai(i) = SIRCADdata.WWThaiInfo(i).RecNum
@@ -408,7 +408,7 @@ Partial Public Class SIRCADReadHAI
                             KOREChai(i) = 0
                             SIRCADdata.WWThaiInfo(i).RecNum = KOREChai(i)
                             SIRCADdata.WWThaiInfo(i).HeadRec = KOREClong(i)
-                            iPos = i * 6 + 1
+                            iPos = i * KORECxHAITIxLEN + 1
                             Dim RecNum As Int16 = SIRCADdata.WWThaiInfo(i).RecNum
                             FilePut(fNum, RecNum, iPos) : iPos += 2
                             Dim HeadRec As Integer = SIRCADdata.WWThaiInfo(i).HeadRec
@@ -418,7 +418,7 @@ Partial Public Class SIRCADReadHAI
                         For j = 1 To KOREChai(i)
                             ' The header layout matches the brace file, but records here are 160
                             ' bytes. Example: HeadRec 1 and j 1 give 512 + 0 * 160 + 1 = 513.
-                            Dim wRecGet As Long = 512 + ((KOREClong(i) + j - 2) * 160) + 1
+                            Dim wRecGet As Long = 512 + ((KOREClong(i) + j - 2) * WWTxHAITIxLEN) + 1
                             ' Each read advances wRecGet. The next record's start is always
                             ' computed from the stride, not from where these reads stop.
                             SIRCADdata.WWThai(i, j).WFUGO = MyboxLib.NoSpc(ScadTool.FileGetString(fNum, 32, wRecGet, True))         ' ＷＷＴの符号

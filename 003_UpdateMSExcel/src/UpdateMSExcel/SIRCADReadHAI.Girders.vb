@@ -75,7 +75,7 @@ Partial Public Class SIRCADReadHAI
                             ' as Binary-mode FileGet uses. For example, record 3 starts at
                             ' (3-1)*96+1 = 193. Because of this, the loop order does not change
                             ' which bytes are read.
-                            pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * 96 + 1
+                            pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * SGxHAITIxLEN + 1
                             ' The reads from here take consecutive fields starting at pos2, so
                             ' their order and widths must match the record layout. Moving or
                             ' dropping one shifts every later field.
@@ -102,7 +102,7 @@ Partial Public Class SIRCADReadHAI
                                 ' The joint file shares the detail file's record numbering but
                                 ' uses 12-byte records, so pos2 is recomputed here. For example,
                                 ' record 3 starts at 25.
-                                pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * 12 + 1
+                                pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * SGxJOINTxLEN + 1
                                 SIRCADdata.SGjoi(X, Y, Z, pos).JOLF = MyboxLib.NoSpc(ScadTool.FileGetString(JoiPorts, 1, pos2, True))
                                 SIRCADdata.SGjoi(X, Y, Z, pos).JOLL = ScadTool.FileGetSingle(JoiPorts, pos2)    '左側の長さ
                                 SIRCADdata.SGjoi(X, Y, Z, pos).JORF = MyboxLib.NoSpc(ScadTool.FileGetString(JoiPorts, 1, pos2, True))
@@ -116,7 +116,7 @@ Partial Public Class SIRCADReadHAI
                     pos = 1
                     For X = 1 To SIRCADdata.Nspx + 1
                         For Y = 0 To SIRCADdata.Nspy + 1
-                            pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * 96 + 1
+                            pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * SGxHAITIxLEN + 1
                             SIRCADdata.SGhai(X, Y, Z, pos).FUGO = MyboxLib.NoSpc(ScadTool.FileGetString(ResPorts, 32, pos2, True))
                             SIRCADdata.SGhai(X, Y, Z, pos).Osae = MyboxLib.NoSpc(ScadTool.FileGetString(ResPorts, 1, pos2, True))
                             SIRCADdata.SGhai(X, Y, Z, pos).YORI = ScadTool.FileGetSingle(ResPorts, pos2)
@@ -137,7 +137,7 @@ Partial Public Class SIRCADReadHAI
 
                             'SGGJOI
                             If JoiPorts > 0 Then
-                                pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * 12 + 1
+                                pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * SGxJOINTxLEN + 1
                                 SIRCADdata.SGjoi(X, Y, Z, pos).JOLF = MyboxLib.NoSpc(ScadTool.FileGetString(JoiPorts, 1, pos2, True))
                                 SIRCADdata.SGjoi(X, Y, Z, pos).JOLL = ScadTool.FileGetSingle(JoiPorts, pos2)    '左側の長さ
                                 SIRCADdata.SGjoi(X, Y, Z, pos).JORF = MyboxLib.NoSpc(ScadTool.FileGetString(JoiPorts, 1, pos2, True))
@@ -232,7 +232,7 @@ Partial Public Class SIRCADReadHAI
                         For X = 0 To SIRCADdata.Nspx + 1
                             ' Each record is 96 bytes at a 1-based position. For example, record 3
                             ' starts at 193.
-                            pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * 96 + 1
+                            pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * RGxHAITIxLEN + 1
                             ' These reads follow the record layout in order, so a change to one
                             ' field width shifts all later fields.
                             SIRCADdata.RGhai(X, Y, Z, pos).FUGO = MyboxLib.NoSpc(ScadTool.FileGetString(ResPorts, 32, pos2, True))
@@ -255,7 +255,7 @@ Partial Public Class SIRCADReadHAI
                             If RGFPorts > 0 Then
                                 ' GGGHAIS shares the detail record numbering but uses 32-byte
                                 ' records. For example, record 3 starts at (3-1)*32+1 = 65.
-                                pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * 32 + 1
+                                pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * RGxFUKASHIxLEN + 1
                                 SIRCADdata.RGfks(X, Y, Z, pos).LW = ScadTool.FileGetInteger(RGFPorts, pos2)
                                 SIRCADdata.RGfks(X, Y, Z, pos).DW = ScadTool.FileGetInteger(RGFPorts, pos2)
                                 SIRCADdata.RGfks(X, Y, Z, pos).RW = ScadTool.FileGetInteger(RGFPorts, pos2)
@@ -282,7 +282,7 @@ Partial Public Class SIRCADReadHAI
                     pos = 1
                     For X = 1 To SIRCADdata.Nspx + 1
                         For Y = 0 To SIRCADdata.Nspy + 1
-                            pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * 96 + 1
+                            pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * RGxHAITIxLEN + 1
                             SIRCADdata.RGhai(X, Y, Z, pos).FUGO = MyboxLib.NoSpc(ScadTool.FileGetString(ResPorts, 32, pos2, True))
                             SIRCADdata.RGhai(X, Y, Z, pos).YORIT = MyboxLib.NoSpc(ScadTool.FileGetString(ResPorts, 1, pos2, True))
                             SIRCADdata.RGhai(X, Y, Z, pos).YORIS = ScadTool.FileGetSingle(ResPorts, pos2)
@@ -301,7 +301,7 @@ Partial Public Class SIRCADReadHAI
                             SIRCADdata.RGhai(X, Y, Z, pos).Space = MyboxLib.NoSpc(ScadTool.FileGetString(ResPorts, 24, pos2, True))
 
                             If RGFPorts > 0 Then
-                                pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * 32 + 1
+                                pos2 = (ScadTool.GhiRec(X, Y, Z, pos) - 1) * RGxFUKASHIxLEN + 1
                                 SIRCADdata.RGfks(X, Y, Z, pos).LW = ScadTool.FileGetInteger(RGFPorts, pos2)
                                 SIRCADdata.RGfks(X, Y, Z, pos).DW = ScadTool.FileGetInteger(RGFPorts, pos2)
                                 SIRCADdata.RGfks(X, Y, Z, pos).RW = ScadTool.FileGetInteger(RGFPorts, pos2)

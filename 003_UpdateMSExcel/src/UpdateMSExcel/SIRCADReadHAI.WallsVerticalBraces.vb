@@ -66,7 +66,7 @@ Partial Public Class SIRCADReadHAI
                             For k = 0 To SIRCADdata.Nspx + 1
                                 ' Records are 128 bytes and the GhiRec value is used as a 1-based
                                 ' record number: record 3 starts at byte (3 - 1) * 128 + 1 = 257.
-                                kLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * 128 + 1
+                                kLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * WWxHAITIxLEN + 1
                                 ' The reads share kLOC and must stay in file order. With 2-byte
                                 ' integers and 4-byte singles the fields come to 104 bytes plus 24
                                 ' of Space, so adding a field means shrinking Space to keep the
@@ -95,7 +95,7 @@ Partial Public Class SIRCADReadHAI
                                 If FNS > 0 Then
                                     ' Side records are 8 bytes under the same record number (LW 2,
                                     ' RW 2, Space 4), so record 3 starts at byte 17.
-                                    iLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * 8 + 1
+                                    iLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * WWxFUKASHIxLEN + 1
                                     SIRCADdata.WWfks(k, j, i, ii).LW = ScadTool.FileGetInteger(FNS, iLOC)
                                     SIRCADdata.WWfks(k, j, i, ii).RW = ScadTool.FileGetInteger(FNS, iLOC)
                                     SIRCADdata.WWfks(k, j, i, ii).Space = MyboxLib.NoSpc(ScadTool.FileGetString(FNS, 4, iLOC, True))
@@ -108,7 +108,7 @@ Partial Public Class SIRCADReadHAI
                         ii = 1
                         For k = 1 To SIRCADdata.Nspx + 1
                             For j = 0 To SIRCADdata.Nspy + 1
-                                kLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * 128 + 1
+                                kLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * WWxHAITIxLEN + 1
                                 SIRCADdata.WWhai(k, j, i, ii).WFUGO = MyboxLib.NoSpc(ScadTool.FileGetString(FN, 32, kLOC, True))
                                 SIRCADdata.WWhai(k, j, i, ii).KFUGO = MyboxLib.NoSpc(ScadTool.FileGetString(FN, 32, kLOC, True))
                                 SIRCADdata.WWhai(k, j, i, ii).YORIT = MyboxLib.NoSpc(ScadTool.FileGetString(FN, 1, kLOC, True))
@@ -131,7 +131,7 @@ Partial Public Class SIRCADReadHAI
                                 SIRCADdata.WWhai(k, j, i, ii).TAREDE = ScadTool.FileGetSingle(FN, kLOC)
                                 SIRCADdata.WWhai(k, j, i, ii).Space = MyboxLib.NoSpc(ScadTool.FileGetString(FN, 24, kLOC, True))
                                 If FNS > 0 Then
-                                    iLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * 8 + 1
+                                    iLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * WWxFUKASHIxLEN + 1
                                     SIRCADdata.WWfks(k, j, i, ii).LW = ScadTool.FileGetInteger(FNS, iLOC)
                                     SIRCADdata.WWfks(k, j, i, ii).RW = ScadTool.FileGetInteger(FNS, iLOC)
                                     SIRCADdata.WWfks(k, j, i, ii).Space = MyboxLib.NoSpc(ScadTool.FileGetString(FNS, 4, iLOC, True))
@@ -230,7 +230,7 @@ Partial Public Class SIRCADReadHAI
                         ' The entry for floor i starts at byte i * 6 + 1: floor 2 at byte 13,
                         ' count in bytes 13 to 14, first record number in bytes 15 to 18. Only 85
                         ' such entries fit ahead of the records at byte 513.
-                        iLOC = (CLng(i) * 6) + 1
+                        iLOC = (CLng(i) * KORECxHAITIxLEN) + 1
                         RECST.RecNum = ScadTool.FileGetInteger(FN, iLOC)
                         RECST.HeadRec = ScadTool.FileGetLong(FN, iLOC)
                         SIRCADdata.XWnum(i) = RECST.RecNum
@@ -256,7 +256,7 @@ Partial Public Class SIRCADReadHAI
                             SIRCADdata.XWnum(j) = 0
                             RECST.RecNum = SIRCADdata.XWnum(j)
                             RECST.HeadRec = FILHED(j)
-                            iLOC0 = (CLng(j) * 6) + 1
+                            iLOC0 = (CLng(j) * KORECxHAITIxLEN) + 1
                             stpos = RECST.RecNum
                             FilePut(FN, stpos, iLOC0)
                             iLOC0 = iLOC0 + 2
@@ -269,7 +269,7 @@ Partial Public Class SIRCADReadHAI
                             ' Records start after the 512-byte header and HeadRec is the 1-based
                             ' number of the floor's first record: HeadRec 5, i = 3 gives 512 + (5
                             ' + 3 - 2) * 128 + 1 = 1281.
-                            kLOC = 512 + ((FILHED(j) + i - 2) * 128) + 1
+                            kLOC = 512 + ((FILHED(j) + i - 2) * XWxHAITIxLEN) + 1
                             ' Fields come to 107 bytes plus 21 of Space, filling the 128-byte
                             ' record; keep that total when changing fields.
                             SIRCADdata.XWhai(j, i).WFUGO = MyboxLib.NoSpc(ScadTool.FileGetString(FN, 32, kLOC, True))
@@ -360,7 +360,7 @@ Partial Public Class SIRCADReadHAI
                         For j = 1 To SIRCADdata.Nspy + 1
                             For k = 1 To SIRCADdata.Nspx + 1
                                 ' Record 3 starts at byte (3 - 1) * 96 + 1 = 193.
-                                kLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * 96 + 1
+                                kLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * VBRAxHAITIxLEN + 1
                                 ' A 32-byte FUGO, four 2-byte integers, twelve 4-byte singles and
                                 ' 8 bytes of Space make the 96-byte record; the reads must stay in
                                 ' this order.
@@ -390,7 +390,7 @@ Partial Public Class SIRCADReadHAI
                         ii = 1
                         For j = 1 To SIRCADdata.Nspy + 1
                             For k = 1 To SIRCADdata.Nspx + 1
-                                kLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * 96 + 1
+                                kLOC = (ScadTool.GhiRec(k, j, i, ii) - 1) * VBRAxHAITIxLEN + 1
                                 SIRCADdata.VBRAhai(k, j, i, ii).FUGO = MyboxLib.NoSpc(ScadTool.FileGetString(FN, 32, kLOC, True))
                                 SIRCADdata.VBRAhai(k, j, i, ii).STX = ScadTool.FileGetInteger(FN, kLOC)
                                 SIRCADdata.VBRAhai(k, j, i, ii).STY = ScadTool.FileGetInteger(FN, kLOC)
@@ -493,7 +493,7 @@ Partial Public Class SIRCADReadHAI
                     For k = 0 To SIRCADdata.Nspz + 1
                         ' The entry for floor k starts at byte k * 6 + 1: 2-byte count, then
                         ' 4-byte first record number.
-                        LFDNUM_WORK = (CLng(k) * 6) + 1
+                        LFDNUM_WORK = (CLng(k) * KORECxHAITIxLEN) + 1
                         SIRCADdata.VVThaiInfo(k).RecNum = ScadTool.FileGetInteger(FN, LFDNUM_WORK)
                         SIRCADdata.VVThaiInfo(k).HeadRec = ScadTool.FileGetLong(FN, LFDNUM_WORK)
                         LFDNUM(k) = SIRCADdata.VVThaiInfo(k).RecNum
@@ -515,7 +515,7 @@ Partial Public Class SIRCADReadHAI
                             LFDNUM(j) = 0
                             SIRCADdata.VVThaiInfo(j).RecNum = LFDNUM(j)
                             SIRCADdata.VVThaiInfo(j).HeadRec = FILHED(j)
-                            FILED_WORK = (CLng(j) * 6) + 1
+                            FILED_WORK = (CLng(j) * KORECxHAITIxLEN) + 1
                             Dim stpos As Short
                             stpos = SIRCADdata.VVThaiInfo(j).RecNum
                             FilePut(FN, stpos, FILED_WORK)
@@ -528,7 +528,7 @@ Partial Public Class SIRCADReadHAI
 
                         For i = 1 To LFDNUM(j)
                             ' HeadRec 5, i = 3 gives 512 + (5 + 3 - 2) * 96 + 1 = 1089.
-                            LFD = 512 + ((FILHED(j) + i - 2) * 96) + 1
+                            LFD = 512 + ((FILHED(j) + i - 2) * VVTxHAITIxLEN) + 1
                             SIRCADdata.VVThai(j, i).Fugo = MyboxLib.NoSpc(ScadTool.FileGetString(FN, 32, LFD, True))
                             SIRCADdata.VVThai(j, i).STX = ScadTool.FileGetInteger(FN, LFD)
                             SIRCADdata.VVThai(j, i).STY = ScadTool.FileGetInteger(FN, LFD)

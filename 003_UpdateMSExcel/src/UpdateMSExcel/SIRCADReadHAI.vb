@@ -52,7 +52,7 @@ Partial Public Class SIRCADReadHAI
                             ' IndToriz gives the record number, records are 64 bytes and file
                             ' positions start at 1. For example, record 3 starts at (3 - 1) * 64 +
                             ' 1 = 129.
-                            st = (IndToriz(i, j, k) - 1) * 64 + 1
+                            st = (IndToriz(i, j, k) - 1) * FFxHAITIxLEN + 1
                             ' The reads below share st and must stay in file field order.
                             ' Reordering or resizing one field shifts every later field.
                             FFhai(i, j, k).FUGO = NoSpc(FileGetString(fn, 32, st, True))
@@ -68,7 +68,7 @@ Partial Public Class SIRCADReadHAI
                             If fnS > 0 Then
                                 ' FFfks records are 32 bytes and use the same record number as the
                                 ' main file, so record 3 starts at 65.
-                                sts = (IndToriz(i, j, k) - 1) * 32 + 1
+                                sts = (IndToriz(i, j, k) - 1) * FFxFUKASHIxLEN + 1
                                 FFfks(i, j, k).LW = FileGetInteger(fnS, sts)
                                 FFfks(i, j, k).DW = FileGetInteger(fnS, sts)
                                 FFfks(i, j, k).RW = FileGetInteger(fnS, sts)
@@ -141,7 +141,7 @@ Partial Public Class SIRCADReadHAI
                 For k = 1 To Nspz
                     For j = 1 To Nspy + 1
                         For i = 1 To Nspx + 1
-                            st = (IndToriz(i, j, k) - 1) * 64 + 1
+                            st = (IndToriz(i, j, k) - 1) * SCxHAITIxLEN + 1
                             With SChai(i, j, k)
                                 .FUGO = NoSpc(FileGetString(fn, 32, st, True))
                                 .WXYORI = FileGetSingle(fn, st)
@@ -157,7 +157,7 @@ Partial Public Class SIRCADReadHAI
                             If fnS > 0 Then
                                 ' SCjoi records are only 8 bytes, so record 3 starts at (3 - 1) *
                                 ' 8 + 1 = 17.
-                                sts = (IndToriz(i, j, k) - 1) * 8 + 1
+                                sts = (IndToriz(i, j, k) - 1) * SCxJOINTxLEN + 1
                                 With SCjoi(i, j, k)
                                     .JOIF = NoSpc(FileGetString(fnS, 1, sts, True))
                                     .JOIL = FileGetSingle(fnS, sts)
@@ -218,7 +218,7 @@ Partial Public Class SIRCADReadHAI
                 For k = 1 To Nspz
                     For j = 1 To Nspy + 1
                         For i = 1 To Nspx + 1
-                            st = (IndToriz(i, j, k) - 1) * 64 + 1
+                            st = (IndToriz(i, j, k) - 1) * RCxHAITIxLEN + 1
                             RChai(i, j, k).FUGO = NoSpc(FileGetString(fn, 32, st, True))
                             RChai(i, j, k).YORI = NoSpc(FileGetString(fn, 1, st, True))
                             RChai(i, j, k).TYORIX = FileGetSingle(fn, st)
@@ -233,7 +233,7 @@ Partial Public Class SIRCADReadHAI
                                 ' The layout differs from FFfks because MW is read before a
                                 ' shorter Space, so the two record readers cannot be shared as
                                 ' they stand.
-                                sts = (IndToriz(i, j, k) - 1) * 32 + 1
+                                sts = (IndToriz(i, j, k) - 1) * RCxFUKASHIxLEN + 1
                                 RCfks(i, j, k).LW = FileGetInteger(fnS, sts)
                                 RCfks(i, j, k).DW = FileGetInteger(fnS, sts)
                                 RCfks(i, j, k).RW = FileGetInteger(fnS, sts)
@@ -306,7 +306,7 @@ Partial Public Class SIRCADReadHAI
                     For i = 1 To Nspx + 1
                         ' Records here are 96 bytes and hold the Fks and Kbr values inline, so
                         ' record 3 starts at 193.
-                        st = (IndToriz(i, j, k) - 1) * 96 + 1
+                        st = (IndToriz(i, j, k) - 1) * FCCxHAITIxLEN + 1
                         FCChai(i, j).Fugo = NoSpc(FileGetString(fn, 32, st, True))
                         FCChai(i, j).Yori = NoSpc(FileGetString(fn, 1, st, True))
                         FCChai(i, j).YORIX = FileGetSingle(fn, st)
@@ -412,7 +412,7 @@ Partial Public Class SIRCADReadHAI
                         ' Records start after a 512-byte header area, and hd(j) is the level's
                         ' 1-based first record. For example, hd = 5 and n = 3 give 512 + 6 * 64 +
                         ' 1 = 897.
-                        st = 512 + (hd(j) + n - 2) * 64 + 1
+                        st = 512 + (hd(j) + n - 2) * PPxHAITIxLEN + 1
                         PPhai(j, n).FUGO = NoSpc(FileGetString(fn, 32, st, True))
                         PPhai(j, n).STX = FileGetInteger(fn, st)
                         PPhai(j, n).STY = FileGetInteger(fn, st)

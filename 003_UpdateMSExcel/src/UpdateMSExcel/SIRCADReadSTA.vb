@@ -84,7 +84,7 @@ Public Class SIRCADReadSTA
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
                         ' The record count is the file length in whole 64-byte records, and a
                         ' trailing partial record is ignored. Example: 200 bytes gives 3 records.
-                        Dim step_ As Integer = filelen \ 64
+                        Dim step_ As Integer = filelen \ BRACxSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ' This gives step_ + 1 elements. With a file shorter than 64 bytes, step_
@@ -94,7 +94,7 @@ Public Class SIRCADReadSTA
                         For i = 1 To step_
                             ' The 1-based byte position of record i: i = 1 starts at byte 1 and i
                             ' = 3 at byte 129.
-                            a = 64 * (i - 1) + 1
+                            a = BRACxSTAxLEN * (i - 1) + 1
                             pt = 0
                             refSTA(i).Initialize()
                             With refSTA(i)
@@ -202,14 +202,14 @@ Public Class SIRCADReadSTA
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
                         ' 256-byte records: for example, a 1,000-byte file gives 3 records and the
                         ' last 232 bytes are ignored.
-                        Dim step_ As Integer = filelen \ 256
+                        Dim step_ As Integer = filelen \ BWxSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim SIRCADdata.BWWsta(step_)
                         For i = 1 To step_
                             ' Record i begins at byte 256 * (i - 1) + 1, for example byte 513 for
                             ' i = 3.
-                            a = 256 * (i - 1) + 1
+                            a = BWxSTAxLEN * (i - 1) + 1
                             SIRCADdata.BWWsta(i).Initialize()
                             With SIRCADdata.BWWsta(i)
                                 .FUGO = MyboxLib.NoSpc(ScadTool.FileGetString(FNum, 7, a, True))
@@ -302,12 +302,12 @@ Public Class SIRCADReadSTA
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
                         ' 128-byte records: a 384-byte file gives 3 records, starting at bytes 1,
                         ' 129 and 257.
-                        Dim step_ As Integer = filelen \ 128
+                        Dim step_ As Integer = filelen \ FFxSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim SIRCADdata.FFsta(step_)
                         For i = 1 To step_
-                            a = 128 * (i - 1) + 1
+                            a = FFxSTAxLEN * (i - 1) + 1
                             ' Unlike most loaders, these records are not passed through Initialize
                             ' first. Each one starts from the default value ReDim gives it.
                             With SIRCADdata.FFsta(i)
@@ -437,14 +437,14 @@ Public Class SIRCADReadSTA
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
                         ' Example: a 6,784-byte file holds 2 records, the second starting at byte
                         ' 3393. A file shorter than 3392 bytes gives 0 records.
-                        Dim step_ As Integer = filelen \ 3392
+                        Dim step_ As Integer = filelen \ KABExSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim refSTA(step_)
 
                         Dim pt As Integer
                         For i = 1 To step_
-                            a = 3392 * (i - 1) + 1
+                            a = KABExSTAxLEN * (i - 1) + 1
                             pt = 0
                             refSTA(i).Initialize()
                             With refSTA(i)
@@ -596,12 +596,12 @@ Public Class SIRCADReadSTA
                     '-------------------<< read STA >>
                     Try
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
-                        Dim step_ As Integer = filelen \ 128
+                        Dim step_ As Integer = filelen \ KKxSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim SIRCADdata.KKKsta(step_)
                         For i = 1 To step_
-                            a = 128 * (i - 1) + 1
+                            a = KKxSTAxLEN * (i - 1) + 1
                             SIRCADdata.KKKsta(i).Initialize()
                             ' strb and fugo cover the first 13 bytes of each record and are not
                             ' stored anywhere. Reading them keeps Dat(1) starting at the right
@@ -812,12 +812,12 @@ Public Class SIRCADReadSTA
                     Try
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
                         ' 256-byte records: a 768-byte file gives 3 records.
-                        Dim step_ As Integer = filelen \ 256
+                        Dim step_ As Integer = filelen \ RCxSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim refSTA(step_)
                         For i = 1 To step_
-                            a = 256 * (i - 1) + 1
+                            a = RCxSTAxLEN * (i - 1) + 1
                             pt = 0
                             refSTA(i).Initialize()
                             With refSTA(i)
@@ -995,12 +995,12 @@ Public Class SIRCADReadSTA
                     '-------------------<< read STA >>
                     Try
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
-                        Dim step_ As Integer = filelen \ 256
+                        Dim step_ As Integer = filelen \ RGxSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim refSTA(step_)
                         For i = 1 To step_
-                            a = 256 * (i - 1) + 1
+                            a = RGxSTAxLEN * (i - 1) + 1
                             pt = 0
                             refSTA(i).Initialize()
                             With refSTA(i)
@@ -1158,13 +1158,13 @@ Public Class SIRCADReadSTA
                         Dim filelen As Long
 
                         filelen = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
-                        Dim step_ As Integer = filelen \ 256
+                        Dim step_ As Integer = filelen \ SCxSTAxLEN
 
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim refSTA(step_)
                         For i = 1 To step_
-                            a = 256 * (i - 1) + 1
+                            a = SCxSTAxLEN * (i - 1) + 1
                             pt = 0
                             refSTA(i).Initialize()
                             With refSTA(i)
@@ -1371,12 +1371,12 @@ Public Class SIRCADReadSTA
                     '-------------------<< read STA >>
                     Try
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
-                        Dim step_ As Integer = filelen \ 128
+                        Dim step_ As Integer = filelen \ SGxSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim refSTA(step_)
                         For i = 1 To step_
-                            a = 128 * (i - 1) + 1
+                            a = SGxSTAxLEN * (i - 1) + 1
                             pt = 0
                             ' Records here are not passed through Initialize. They start from the
                             ' default value ReDim gives them.
@@ -1512,12 +1512,12 @@ Public Class SIRCADReadSTA
                     '-------------------<< read STA >>
                     Try
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
-                        Dim step_ As Integer = filelen \ 256
+                        Dim step_ As Integer = filelen \ SLxSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim SIRCADdata.SLBsta(step_)
                         For i = 1 To step_
-                            a = 256 * (i - 1) + 1
+                            a = SLxSTAxLEN * (i - 1) + 1
                             SIRCADdata.SLBsta(i).Initialize()
                             With SIRCADdata.SLBsta(i)
                                 .FUGO1 = MyboxLib.NoSpc(ScadTool.FileGetString(FNum, 2, a, True))
@@ -1622,13 +1622,13 @@ Public Class SIRCADReadSTA
                     Try
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
                         ' 64-byte records: a 640-byte file gives 10 records.
-                        Dim step_ As Integer = filelen \ 64
+                        Dim step_ As Integer = filelen \ VBRAxSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim refSTA(step_)
                         Dim pt As Integer
                         For i = 1 To step_
-                            a = 64 * (i - 1) + 1
+                            a = VBRAxSTAxLEN * (i - 1) + 1
                             pt = 0
                             ' As in Access3SGsta, records here are not passed through Initialize
                             ' before being filled.
@@ -1747,12 +1747,12 @@ Public Class SIRCADReadSTA
                     '-------------------<< read STA >>
                     Try
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
-                        Dim step_ As Integer = filelen \ 256
+                        Dim step_ As Integer = filelen \ VOIDxSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim SIRCADdata.VOIDsta(step_)
                         For i = 1 To step_
-                            a = 256 * (i - 1) + 1
+                            a = VOIDxSTAxLEN * (i - 1) + 1
                             SIRCADdata.VOIDsta(i).Initialize()
                             With SIRCADdata.VOIDsta(i)
                                 .FUGO = MyboxLib.NoSpc(ScadTool.FileGetString(FNum, 7, a, True))
@@ -1903,12 +1903,12 @@ Public Class SIRCADReadSTA
                     '-------------------<< read STA >>
                     Try
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
-                        Dim step_ As Integer = filelen \ 128
+                        Dim step_ As Integer = filelen \ WWxSTAxLEN
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim SIRCADdata.WWWsta(step_)
                         For i = 1 To step_
-                            a = 128 * (i - 1) + 1
+                            a = WWxSTAxLEN * (i - 1) + 1
                             SIRCADdata.WWWsta(i).Initialize()
                             With SIRCADdata.WWWsta(i)
                                 .FUGO = MyboxLib.NoSpc(ScadTool.FileGetString(FNum, 7, a, True))
@@ -2008,7 +2008,7 @@ Public Class SIRCADReadSTA
                         Dim filelen As Long = Microsoft.VisualBasic.FileSystem.FileLen(fileSTA)
                         ' Example: a 17,088-byte file gives 3 records, starting at bytes 1, 5697
                         ' and 11393. Bytes beyond the last whole record are ignored.
-                        Dim step_ As Integer = filelen \ 5696   'recLen=5696
+                        Dim step_ As Integer = filelen \ YUKAxSTAxLEN   'recLen=5696
                         FNum = FreeFile()
                         FileOpen(FNum, fileSTA, OpenMode.Binary)
                         ReDim refSTA(step_)
@@ -2016,7 +2016,7 @@ Public Class SIRCADReadSTA
                         Dim pt As Integer
                         For i = 1 To step_
                             ' Record i begins at byte 5696 * (i - 1) + 1.
-                            a = 5696 * (i - 1) + 1
+                            a = YUKAxSTAxLEN * (i - 1) + 1
                             pt = 0
                             refSTA(i).Initialize()
                             With refSTA(i)
