@@ -520,18 +520,14 @@ namespace App
                     test = sheet[2 + rowSize + skipped, 1].Text;
                 } while (test != null);
 
-                int a1 = rowSize;
-
                 StreamWriter sw = new StreamWriter(pathName, false, System.Text.Encoding.GetEncoding((string)StringDecoder.DecodeText2344Len18()));
 
                 sw.WriteLine((string)StringDecoder.DecodeText564Len4() + SheetName);
-                sw.WriteLine(a1);
+                sw.WriteLine(rowSize);
                 sw.WriteLine((string)StringDecoder.DecodeText2284Len50());
-                for (int i = 1; i <= a1; i++)
+                for (int i = 1; i <= rowSize; i++)
                 {
-                    string a2 = tagDict[SheetName + i];
-
-                    sw.WriteLine(a2);
+                    sw.WriteLine(tagDict[SheetName + i]);
                 }
                 sw.WriteLine("");
                 sw.Close();
