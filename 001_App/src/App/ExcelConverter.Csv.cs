@@ -343,8 +343,6 @@ namespace App
                         break;
                     }
 
-                    test = null;
-
                     typeText = sheet[2 + rowSize + skipped, k + 1].Text;
                     if (typeText.Contains((string)StringDecoder.DecodeText1740Len2()))
                     {
