@@ -472,6 +472,7 @@ Namespace App.Resources
                             Next
                         Next
                         FileClose(fileNo)
+                        fileNo = 0
                     End If
                     ' A missing file still reaches this line and returns True.
                     result = True
@@ -480,7 +481,9 @@ Namespace App.Resources
             Catch ex As Exception
                 Dim errorMessage As String = ""
             Finally
-                FileClose(fileNo)
+                If fileNo > 0 Then
+                    FileClose(fileNo)
+                End If
             End Try
             Return result
         End Function
