@@ -68,7 +68,7 @@ Partial Public Class BinaryModelReader
                             通道数组(通道号) = 0
                             ProjectState.bxv(通道号).Count1 = 通道数组(通道号)
                             ProjectState.bxv(通道号).Stamp = 记录数组(通道号)
-                            读文件偏移地址 = (通道号 - 1L) * 6 + 1
+                            读文件偏移地址 = 通道号 * 6L + 1
                             FilePut(当前通道号, CShort(ProjectState.bxv(通道号).Count1), 读文件偏移地址)
                             读文件偏移地址 = 读文件偏移地址 + 2
                             FilePut(当前通道号, CInt(ProjectState.bxv(通道号).Stamp), 读文件偏移地址)
@@ -173,7 +173,7 @@ Partial Public Class BinaryModelReader
                             通道数组(通道号) = 0
                             ProjectState.bxs(通道号).Count1 = 通道数组(通道号)
                             ProjectState.bxs(通道号).Stamp = 记录数组(通道号)
-                            读文件偏移地址 = (通道号 - 1L) * 6 + 1
+                            读文件偏移地址 = 通道号 * 6L + 1
                             FilePut(当前通道号, CShort(ProjectState.bxs(通道号).Count1), 读文件偏移地址)
                             读文件偏移地址 = 读文件偏移地址 + 2
                             FilePut(当前通道号, CInt(ProjectState.bxs(通道号).Stamp), 读文件偏移地址)
@@ -424,7 +424,7 @@ Partial Public Class BinaryModelReader
                             通道数组(通道号) = 0
                             ProjectState.bxu(通道号).Count1 = 通道数组(通道号)
                             ProjectState.bxu(通道号).Stamp = 记录数组(通道号)
-                            读文件偏移地址 = (通道号 - 1L) * 6 + 1
+                            读文件偏移地址 = 通道号 * 6L + 1
                             FilePut(当前通道号, CShort(ProjectState.bxu(通道号).Count1), 读文件偏移地址)
                             读文件偏移地址 = 读文件偏移地址 + 2
                             FilePut(当前通道号, CInt(ProjectState.bxu(通道号).Stamp), 读文件偏移地址)
@@ -437,27 +437,27 @@ Partial Public Class BinaryModelReader
                             ProjectState.bxc(通道号, 序号).Text2 = Native.TrimEdges(RecordReader.bpx(当前通道号, 32, 读文件偏移地址, True))
                             ProjectState.bxc(通道号, 序号).Count1 = RecordReader.cer(当前通道号, 读文件偏移地址)
                             ProjectState.bxc(通道号, 序号).Count2 = RecordReader.cer(当前通道号, 读文件偏移地址)
-                            ' In this file the measure fields are read with cer, the same reader
-                            ' as the counts, not with cet.
-                            ProjectState.bxc(通道号, 序号).Measure1 = RecordReader.cer(当前通道号, 读文件偏移地址)
-                            ProjectState.bxc(通道号, 序号).Measure2 = RecordReader.cer(当前通道号, 读文件偏移地址)
+                            ' In this file the measure fields are read with cet, the same reader
+                            ' as in the other files.
+                            ProjectState.bxc(通道号, 序号).Measure1 = RecordReader.cet(当前通道号, 读文件偏移地址)
+                            ProjectState.bxc(通道号, 序号).Measure2 = RecordReader.cet(当前通道号, 读文件偏移地址)
                             ProjectState.bxc(通道号, 序号).Count3 = RecordReader.cer(当前通道号, 读文件偏移地址)
                             ProjectState.bxc(通道号, 序号).Count4 = RecordReader.cer(当前通道号, 读文件偏移地址)
-                            ProjectState.bxc(通道号, 序号).Measure3 = RecordReader.cer(当前通道号, 读文件偏移地址)
-                            ProjectState.bxc(通道号, 序号).Measure4 = RecordReader.cer(当前通道号, 读文件偏移地址)
+                            ProjectState.bxc(通道号, 序号).Measure3 = RecordReader.cet(当前通道号, 读文件偏移地址)
+                            ProjectState.bxc(通道号, 序号).Measure4 = RecordReader.cet(当前通道号, 读文件偏移地址)
                             ' Single-byte text fields alternate with measures from here on. Their
                             ' order must follow the file layout exactly.
                             ProjectState.bxc(通道号, 序号).Text3 = Native.TrimEdges(RecordReader.bpx(当前通道号, 1, 读文件偏移地址, True))
-                            ProjectState.bxc(通道号, 序号).Measure5 = RecordReader.cer(当前通道号, 读文件偏移地址)
+                            ProjectState.bxc(通道号, 序号).Measure5 = RecordReader.cet(当前通道号, 读文件偏移地址)
                             ProjectState.bxc(通道号, 序号).Text4 = Native.TrimEdges(RecordReader.bpx(当前通道号, 1, 读文件偏移地址, True))
                             ProjectState.bxc(通道号, 序号).Text5 = Native.TrimEdges(RecordReader.bpx(当前通道号, 1, 读文件偏移地址, True))
-                            ProjectState.bxc(通道号, 序号).Measure6 = RecordReader.cer(当前通道号, 读文件偏移地址)
+                            ProjectState.bxc(通道号, 序号).Measure6 = RecordReader.cet(当前通道号, 读文件偏移地址)
                             ProjectState.bxc(通道号, 序号).Text6 = Native.TrimEdges(RecordReader.bpx(当前通道号, 1, 读文件偏移地址, True))
-                            ProjectState.bxc(通道号, 序号).Measure7 = RecordReader.cer(当前通道号, 读文件偏移地址)
+                            ProjectState.bxc(通道号, 序号).Measure7 = RecordReader.cet(当前通道号, 读文件偏移地址)
                             ProjectState.bxc(通道号, 序号).Text7 = Native.TrimEdges(RecordReader.bpx(当前通道号, 1, 读文件偏移地址, True))
-                            ProjectState.bxc(通道号, 序号).Measure8 = RecordReader.cer(当前通道号, 读文件偏移地址)
+                            ProjectState.bxc(通道号, 序号).Measure8 = RecordReader.cet(当前通道号, 读文件偏移地址)
                             ProjectState.bxc(通道号, 序号).Text8 = Native.TrimEdges(RecordReader.bpx(当前通道号, 1, 读文件偏移地址, True))
-                            ProjectState.bxc(通道号, 序号).Measure9 = RecordReader.cer(当前通道号, 读文件偏移地址)
+                            ProjectState.bxc(通道号, 序号).Measure9 = RecordReader.cet(当前通道号, 读文件偏移地址)
                             ProjectState.bxc(通道号, 序号).Count5 = RecordReader.cer(当前通道号, 读文件偏移地址)
                             ProjectState.bxc(通道号, 序号).Count6 = RecordReader.cer(当前通道号, 读文件偏移地址)
                             ProjectState.bxc(通道号, 序号).Count7 = RecordReader.cer(当前通道号, 读文件偏移地址)
