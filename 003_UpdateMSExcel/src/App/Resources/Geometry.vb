@@ -103,7 +103,6 @@ Public Class Geometry
         ' Example: centres (0,0) and (6,0), both radii 5, give 0.6, an offset of about 53.13
         ' degrees, and points (3,4) and (3,-4).
         dCosTheta = (Math.Pow(r1, 2.0) + Math.Pow(dCentreDistance, 2.0) - Math.Pow(r2, 2.0)) / (2 * r1 * dCentreDistance)
-        If (dCosTheta = 0) Then Return returnValue
 
         ' atan of sin/cos lands in (-90, 90) degrees. A negative cosine gives a negative result,
         ' and adding a half turn puts the offset in (90, 180).
@@ -522,7 +521,7 @@ Public Class Geometry
         If (Math.Abs(clsMath_pointToLineDistance(p1x, p1y, p2x, p2y, p3x, p3y)) <= 0.0001) Then
             result = False
         Else
-            midDistance = Math.Abs(clsMath_pointToLineSegmentDistance(p1x, p1y, p2x, p2y, p3x, p3y))
+            midDistance = STC_XY_Distance((p1x + p2x) / 2, (p1y + p2y) / 2, p3x, p3y)
             If midDistance <> 1.79769313486231E+308 AndAlso Math.Abs(midDistance - STC_XY_Distance(p1x, p1y, p2x, p2y) / 2) <= 0.0001 Then
                 radius = midDistance
                 cx = (p1x + p2x) / 2
@@ -531,7 +530,7 @@ Public Class Geometry
                 ' Solves x^2 + y^2 + D*x + E*y + F = 0 through the three points. Example: (0,0),
                 ' (2,0), (0,2) give D = -2, E = -2, F = 0, so centre (1,1) and radius sqrt(2).
                 If (Math.Abs(p2y - p3y) < 0.0001) Then
-                    denominator = p1x - p3x
+                    denominator = p2x - p3x
                 ElseIf ((p2x - p3x) * (p1y - p3y) = 0) Then
                     denominator = p1x - p3x
                 Else
@@ -540,7 +539,7 @@ Public Class Geometry
 
                 numerator1 = Math.Pow(p3x, 2.0) - Math.Pow(p1x, 2.0) + Math.Pow(p3y, 2.0) - Math.Pow(p1y, 2.0)
                 If (Math.Abs(p2y - p3y) < 0.0001) Then
-                    numerator2 = 1
+                    numerator2 = numerator1 - (Math.Pow(p3x, 2.0) - Math.Pow(p2x, 2.0) + Math.Pow(p3y, 2.0) - Math.Pow(p2y, 2.0))
                 Else
                     numerator2 = (Math.Pow(p3x, 2.0) - Math.Pow(p2x, 2.0) + Math.Pow(p3y, 2.0) - Math.Pow(p2y, 2.0)) * (p1y - p3y) / (p2y - p3y)
                 End If
@@ -548,7 +547,7 @@ Public Class Geometry
                 coefD = (numerator1 - numerator2) / denominator
                 numerator3 = Math.Pow(p3x, 2.0) - Math.Pow(p2x, 2.0) + Math.Pow(p3y, 2.0) - Math.Pow(p2y, 2.0)
                 If (Math.Abs(p2y - p3y) < 0.0001) Then
-                    coefE = 1
+                    coefE = (numerator1 - coefD * (p1x - p3x)) / (p1y - p3y)
                 Else
                     coefE = (numerator3 - coefD * (p2x - p3x)) / (p2y - p3y)
                 End If
