@@ -81,14 +81,14 @@ Partial Public Class ImportForm
 
     ''' <summary>
     ''' Loads the workbook, runs the sheet updates in a fixed order, and saves the book back to the
-    ''' same path. False comes only from a failed write probe. A missing maintenance sheet skips the
+    ''' same path. False comes from a failed write probe or a load, update or save error. A missing maintenance sheet skips the
     ''' updates and the save, but the result is still True.
     ''' </summary>
     Private Function UpdateRawData() As Boolean
         Dim RetVal As Boolean = False
 
+        Dim Xbook As New C1XLBook
         Try
-            Dim Xbook As New C1XLBook
 
             Try
                 ' Opening for write and closing again checks that the file is not locked or
@@ -101,6 +101,7 @@ Partial Public Class ImportForm
                 fs.Dispose()
             Catch Ex As Exception
                 MessageBox.Show(StringTable.ReadStringAt13306Length94(), StringTable.DecodeAt8952Len6(), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Xbook.Dispose()
                 RetVal = False
                 Return RetVal
             End Try
@@ -158,6 +159,10 @@ Partial Public Class ImportForm
             Xbook.Dispose()
 
         Catch ex As Exception
+            Xbook.Dispose()
+            MessageBox.Show(ex.Message)
+            RetVal = False
+            Return RetVal
         End Try
         RetVal = True
         Return RetVal
