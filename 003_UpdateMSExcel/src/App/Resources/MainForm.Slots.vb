@@ -131,10 +131,11 @@ Partial Public Class MainForm
         Else
             IndexHelper.DecodeBayIndex(sourceKind, sourceIndex, level, bayIndex)
             ProjectState.CurrentBay = ProjectState.Bays(level, bayIndex)
-            ' The bay path copies only the grid ends and end scales into CurrentSpan. Its other
-            ' fields, such as Camber read in ApplyGeometry, keep whatever the previous span left
-            ' there.
+            ' The bay path copies only the grid ends and end scales into CurrentSpan, and clears
+            ' Camber, which ApplyGeometry reads. Its other fields keep whatever the previous span
+            ' left there.
             ProjectState.CurrentSpan.Id = ProjectState.CurrentBay.Id
+            ProjectState.CurrentSpan.Camber = 0.0
             ProjectState.CurrentSpan.StartColumn = ProjectState.CurrentBay.StartColumn
             ProjectState.CurrentSpan.StartRow = ProjectState.CurrentBay.StartRow
             ProjectState.CurrentSpan.EndColumn = ProjectState.CurrentBay.EndColumn
@@ -214,7 +215,7 @@ Partial Public Class MainForm
 
         ' Members from tables 2 and 4 get no span mark. The remaining kinds are keyed by level
         ' plus the column and row names of both span ends, and the first mark for a key wins.
-        If (sectionKind = StringTable.DecodeAt18056Len12() Or sectionKind = StringTable.DecodeAt17514Len12()) Then
+        If (Native.TrimEdges(sectionKind) = StringTable.DecodeAt18056Len12() Or Native.TrimEdges(sectionKind) = StringTable.DecodeAt17514Len12()) Then
         Else
             ' The key is built twice, so both format calls must stay identical or the duplicate
             ' check stops matching.
