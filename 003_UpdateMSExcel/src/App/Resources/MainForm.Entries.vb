@@ -586,10 +586,10 @@ Namespace App.Resources
                 Next
                 For intSeg = intStart To intEnd
                     If intSeg = intStart Then
-                        dblMaxX2 = ProjectState.JointArray(intNo).Segments(intSeg).Points(1).X
+                        dblMaxX2 = ProjectState.JointArray(intNo).Segments(intSeg).Points(5).X
                     End If
                     If intSeg = intStart Then
-                        dblMaxY2 = ProjectState.JointArray(intNo).Segments(intSeg).Points(1).Y
+                        dblMaxY2 = ProjectState.JointArray(intNo).Segments(intSeg).Points(5).Y
                     End If
                     For intPt = 5 To 8
                         dblCurX = ProjectState.JointArray(intNo).Segments(intSeg).Points(intPt).X
