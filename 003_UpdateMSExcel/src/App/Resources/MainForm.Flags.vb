@@ -247,10 +247,10 @@ Partial Public Class MainForm
             Next
             For frameIndex = firstFrame To lastFrame
                 If frameIndex = firstFrame Then
-                    maxBX = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(1).X
+                    maxBX = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(5).X
                 End If
                 If frameIndex = firstFrame Then
-                    maxBY = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(1).Y
+                    maxBY = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(5).Y
                 End If
                 For pointIndex = 5 To 8
                     curX = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(pointIndex).X
@@ -315,6 +315,8 @@ Partial Public Class MainForm
                 minBY = 0
                 curX = 0
                 curY = 0
+                totalAZ = 0
+                totalBZ = 0
                 For frameIndex = firstFrame + 3 To firstFrame + 6
                     If frameIndex = firstFrame + 3 Then
                         maxAX = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(1).X
@@ -346,10 +348,10 @@ Partial Public Class MainForm
                 Next
                 For frameIndex = firstFrame + 3 To firstFrame + 6
                     If frameIndex = firstFrame + 3 Then
-                        maxBX = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(1).X
+                        maxBX = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(5).X
                     End If
                     If frameIndex = firstFrame + 3 Then
-                        maxBY = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(1).Y
+                        maxBY = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(5).Y
                     End If
                     For pointIndex = 5 To 8
                         curX = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(pointIndex).X
@@ -361,7 +363,7 @@ Partial Public Class MainForm
                 Next
                 For frameIndex = firstFrame + 3 To firstFrame + 6
                     If frameIndex = firstFrame + 3 Then
-                        minBX = maxBY
+                        minBX = maxBX
                     End If
                     If frameIndex = firstFrame + 3 Then
                         minBY = maxBY
@@ -425,6 +427,8 @@ Partial Public Class MainForm
                 minBY = 0
                 curX = 0
                 curY = 0
+                totalAZ = 0
+                totalBZ = 0
                 ' The exclusion tests absolute frame numbers 4 to 6, which are the same frames as
                 ' firstFrame+3 to firstFrame+5 only when firstFrame is 1. For the end segment it
                 ' depends on where the window falls. The 16 divisor below assumes 4 of the 7
@@ -464,11 +468,11 @@ Partial Public Class MainForm
                 Next
                 For frameIndex = firstFrame To lastFrame
                     If frameIndex <> 4 AndAlso frameIndex <> 5 AndAlso frameIndex <> 6 Then
-                        If frameIndex = firstFrame + 3 Then
-                            maxBX = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(1).X
+                        If frameIndex = firstFrame Then
+                            maxBX = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(5).X
                         End If
-                        If frameIndex = firstFrame + 3 Then
-                            maxBY = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(1).Y
+                        If frameIndex = firstFrame Then
+                            maxBY = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(5).Y
                         End If
                         For pointIndex = 5 To 8
                             curX = ProjectState.JointArray(sampleIndex).Frames(frameIndex).Points(pointIndex).X
@@ -481,10 +485,10 @@ Partial Public Class MainForm
                 Next
                 For frameIndex = firstFrame To lastFrame
                     If frameIndex <> 4 AndAlso frameIndex <> 5 AndAlso frameIndex <> 6 Then
-                        If frameIndex = firstFrame + 3 Then
-                            minBX = maxBY
+                        If frameIndex = firstFrame Then
+                            minBX = maxBX
                         End If
-                        If frameIndex = firstFrame + 3 Then
+                        If frameIndex = firstFrame Then
                             minBY = maxBY
                         End If
                         For pointIndex = 5 To 8
