@@ -804,8 +804,8 @@ Partial Public Class MainForm
                         blnPrevRow = False
                         blnNextRow = False
                     Else
-                        blnPrevRow = False
-                        blnNextRow = True
+                        blnPrevRow = True
+                        blnNextRow = False
                     End If
                 Else
                     If ProjectState.udtExcelCllvalue(intMergeRow, intCellCol, intGridLayer, intSameRow).Count1 = 0 And ProjectState.udtExcelCllvalue(intMergeRow, intCellCol, intGridLayer, intSameRow).Count2 = 0 And ProjectState.udtExcelCllvalue(intMergeRow, intCellCol, intGridLayer, intSameRow).Count3 = 0 And ProjectState.udtExcelCllvalue(intMergeRow, intCellCol, intGridLayer, intSameRow).Count4 = 0 Then
