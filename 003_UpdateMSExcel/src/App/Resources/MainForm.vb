@@ -78,7 +78,7 @@ Partial Public Class MainForm
     Private Sub HandleFormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         ' Closing is refused while Tag marks work as pending.
-        If Me.Tag IsNot "" Then
+        If Me.Tag IsNot Nothing AndAlso Me.Tag.ToString() <> "" Then
             e.Cancel = True
             Exit Sub
         End If
@@ -128,7 +128,7 @@ Partial Public Class MainForm
             MessageBox.Show(StringTable.DecodeAt1634Len24(), StringTable.DecodeAt8952Len6())
         End Try
 
-        Return True
+        Return blnReturn
 
     End Function
 
