@@ -25,6 +25,7 @@ Public Class ReportExporter
             ' Any result other than OK leaves the Try with success still False and skips the
             ' summary prompt.
             If result <> DialogResult.OK Then
+                progressDialog.Dispose()
                 Exit Try
             End If
             progressDialog.Dispose()
@@ -33,6 +34,7 @@ Public Class ReportExporter
             Dim mainDialog As New MainForm
             result = mainDialog.ShowDialog
             If result <> DialogResult.OK Then
+                mainDialog.Dispose()
                 Exit Try
             End If
             mainDialog.Dispose()
@@ -42,6 +44,7 @@ Public Class ReportExporter
             Dim importDialog As New ImportForm
             result = importDialog.ShowDialog
             If result <> DialogResult.OK Then
+                importDialog.Dispose()
                 Exit Try
             End If
             importDialog.Dispose()
