@@ -73,6 +73,7 @@ Public Class ReportWriter
 
                 Dim dialog As New SummaryDialog
                 dialog.ShowDialog()
+                dialog.Dispose()
             End If
         End If
     End Sub
