@@ -208,7 +208,7 @@ Public Class CalcFigure
                 ' centre line and each crossing. Example: with radii 5 and 5 and centres 6 apart,
                 ' (25 + 36 − 25) / 60 = 0.6, so d_rad = atan(0.8 / 0.6) ≈ 0.927 rad (53.13°).
                 d_Rdeg = (Cr1 ^ 2 + d_Dist ^ 2 - Cr2 ^ 2) / (2 * Cr1 * d_Dist)
-                If d_Rdeg = 0 Then
+                If Cr1 * d_Dist = 0 Then
                 Else
                     d_Snr = Math.Sqrt(1 - d_Rdeg ^ 2) / d_Rdeg
                     d_rad = Math.Atan(d_Snr)
@@ -647,7 +647,7 @@ CheckPoint10005:
             If B > 0 Then
                 CosA = 0
                 SinA = 1
-            Else
+            ElseIf B < 0 Then
                 CosA = 0
                 SinA = -1
             End If
@@ -850,11 +850,10 @@ CheckPoint10005:
             i_Ret = False
         Else
             Dim VarArea As Double
-            VarArea = System.Math.Abs(LinePointDistArea(X1, Y1, X2, Y2, X3, Y3))
-            ' Shortcut: when P3's height over segment P1P2 equals half its length, the midpoint of
-            ' P1P2 is taken as the centre. Example: (0,0), (2,0) and (1,1) give centre (1,0) and
-            ' radius 1. LinePointDistArea returns MaxValue when P3 does not project onto the
-            ' segment, which skips this shortcut.
+            VarArea = PointPointDist((X1 + X2) / 2, (Y1 + Y2) / 2, X3, Y3)
+            ' Shortcut: when P3's distance from the midpoint of P1P2 equals half its length, P3
+            ' lies on the circle with P1P2 as its diameter, so that midpoint is the centre.
+            ' Example: (0,0), (2,0) and (1,1) give centre (1,0) and radius 1.
             If (VarArea <> System.Double.MaxValue) AndAlso (System.Math.Abs(VarArea - PointPointDist(X1, Y1, X2, Y2) / 2) <= 0.0001) Then
                 Rr = VarArea
                 Ox = (X1 + X2) / 2
@@ -865,7 +864,7 @@ CheckPoint10005:
                 ' Example: (0,0), (4,0) and (0,4) give A = −4, B = −4, C = 0, so the centre is
                 ' (2,2) and the radius is √8 ≈ 2.83.
                 If (System.Math.Abs(Y2 - Y3) < 0.0001) Then
-                    d_X2mX1 = X1 - X3
+                    d_X2mX1 = X2 - X3
                 Else
                     If ((X2 - X3) * (Y1 - Y3) = 0.0) Then
                         d_X2mX1 = X1 - X3
@@ -877,7 +876,7 @@ CheckPoint10005:
                 d_X3Pow2 = System.Math.Pow(X3, 2.0) - System.Math.Pow(X1, 2.0) + System.Math.Pow(Y3, 2.0) - System.Math.Pow(Y1, 2.0)
 
                 If (System.Math.Abs(Y2 - Y3) < 0.0001) Then
-                    d_Y3mY1 = 1
+                    d_Y3mY1 = d_X3Pow2 - (System.Math.Pow(X3, 2.0) - System.Math.Pow(X2, 2.0) + System.Math.Pow(Y3, 2.0) - System.Math.Pow(Y2, 2.0))
                 Else
                     d_Y3mY1 = (System.Math.Pow(X3, 2.0) - System.Math.Pow(X2, 2.0) + System.Math.Pow(Y3, 2.0) - System.Math.Pow(Y2, 2.0)) * (Y1 - Y3) / (Y2 - Y3)
                 End If
@@ -885,7 +884,7 @@ CheckPoint10005:
                 d_A = (d_X3Pow2 - d_Y3mY1) / d_X2mX1
                 d_X3mX2 = System.Math.Pow(X3, 2.0) - System.Math.Pow(X2, 2.0) + System.Math.Pow(Y3, 2.0) - System.Math.Pow(Y2, 2.0)
                 If (System.Math.Abs(Y2 - Y3) < 0.0001) Then
-                    d_Y3mY2 = 1
+                    d_Y3mY2 = (d_X3Pow2 - d_A * (X1 - X3)) / (Y1 - Y3)
                 Else
                     d_Y3mY2 = (d_X3mX2 - d_A * (X2 - X3)) / (Y2 - Y3)
                 End If
@@ -1728,6 +1727,7 @@ CheckPoint10005:
 
             If (System.Math.Abs(d_Cos) <= 0.0001) Then
                 d_Rad = System.Math.Sign(d_Sin) * 3.141592654 / 2
+                d_Cos = 0.0
             Else
                 d_Tan = d_Sin / d_Cos
                 d_Rad = System.Math.Atan(d_Tan)
