@@ -57,6 +57,15 @@ Public Class JourneyTests
         Assert.StartsWith("***** エクセルファイルの更新(SS3) 変換開始", log.First())
         Assert.StartsWith("***** エクセルファイルの更新(SS3) 変換完了", log.Last())
         Assert.Contains(" 値の更新 :       【柱】の【躯体寸法1】の値を【500】から【600.000】に変更しました。 (5行目, フロア=1FL, X軸 = X1, Y軸 = Y1)", log)
+
+        ' A new profile takes an index below every one an earlier run gave: -4 after -3.
+        Dim earlier As New TestJob(-3)
+        Run(earlier.Csv, earlier.Book, AddressOf Answer)
+        Using stream As New FileStream(earlier.Book, FileMode.Open, FileAccess.Read)
+            Dim wb As New XSSFWorkbook(stream)
+            Assert.Equal({"-4"}, Cells(wb, "柱", 5, 4))
+            Assert.Equal({"-3", "-4"}, {Cells(wb, "断面形状", 2, 10)(0), Cells(wb, "断面形状", 3, 10)(0)})
+        End Using
     End Sub
 
     <Fact>
@@ -78,5 +87,11 @@ Public Class JourneyTests
             main.Show()
             Assert.Equal({other, job.Book}, {main.Controls.Find("tbCSV", True)(0).Text, main.Controls.Find("tbExcel", True)(0).Text})
         End Using
+
+        ' A workbook that cannot be read stops the run with a message, and the run is not logged as done.
+        Dim broken As String = Path.Combine(job.Folder, "broken.xlsx")
+        File.WriteAllText(broken, "not a workbook")
+        Run(job.Csv, broken, AddressOf Answer)
+        Assert.DoesNotContain(Convertlog.ConvLog.LogItem.Skip(1).Take(Convertlog.ConvLog.LogNum), Function(line) line.Contains("変換完了"))
     End Sub
 End Class

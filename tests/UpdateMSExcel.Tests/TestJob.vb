@@ -7,7 +7,8 @@ Imports NPOI.XSSF.UserModel
 ''' (model.job, laid out as the readers read it) and the workbook book.xlsx. The job has one span
 ''' each way (grid X1-X2, Y1-Y2) and the floors 1FL and 2FL: RC column C1 at X1/Y1 and steel column
 ''' SC1 (H-400x200, a profile the workbook lacks) at X2/Y1 on 1FL, RC girder G1 along X1-X2 on Y1 on
-''' 2FL.
+''' 2FL. A non-zero earlierProfile puts a profile that an earlier run added, with that index, in
+''' the workbook's table of new profiles.
 ''' </summary>
 Friend NotInheritable Class TestJob
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "UpdateMSExcel-" & Guid.NewGuid().ToString("N"))
@@ -15,11 +16,11 @@ Friend NotInheritable Class TestJob
     Public ReadOnly Job As String = Path.Combine(Folder, "model.job")
     Public ReadOnly Book As String = Path.Combine(Folder, "book.xlsx")
 
-    Public Sub New()
+    Public Sub New(Optional ByVal earlierProfile As Integer = 0)
         Directory.CreateDirectory(Job)
         File.WriteAllText(Csv, "")
         WriteJob()
-        WriteBook()
+        WriteBook(earlierProfile)
     End Sub
 
     ''' <summary>The job path as the link program hands it on, with Windows separators.</summary>
@@ -96,13 +97,14 @@ Friend NotInheritable Class TestJob
     End Sub
 
     ''' <summary>The sheets that ConvertExcelForm reads, with the old values of the members.</summary>
-    Private Sub WriteBook()
+    Private Sub WriteBook(ByVal earlierProfile As Integer)
         Using wb As New XSSFWorkbook()
             Dim floors As ISheet = wb.CreateSheet("フロア")
             SetRow(floors, 2, 1, 1, "1FL")
             SetRow(floors, 3, 1, 2, "2FL")
             Dim profiles As ISheet = wb.CreateSheet("断面形状")
             SetRow(profiles, 2, 1, 1, "SSC鉄骨柱-角型鋼管(X)300*300*12.0*12.0")
+            If earlierProfile <> 0 Then SetRow(profiles, 2, 10, earlierProfile, "SSC鉄骨柱-角型鋼管(X)200*200*9.0*9.0")
             Dim columns As ISheet = wb.CreateSheet("柱")
             Header(columns, {"ID", "フロアインデックス", "組み立て法(0=矩形/3=円形/2=断面形状)", "断面形状インデックス", "躯体寸法1", "躯体寸法2あるいは直径"},
                    {"Grid_Start_X", "Grid_Start_Y", "strength_concrete", "TOP_D_reinforcement_main", "TOP_count_main_X_1st", "BASE_count_main_X_1st", "BASE_count_main_Y_1st"})

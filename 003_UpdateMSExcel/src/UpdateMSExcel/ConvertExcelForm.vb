@@ -6,7 +6,7 @@ Namespace UpdateMSExcel
 ''' <summary>
 ''' Progress form that performs the entire workbook update on the UI thread. It starts the run on
 ''' its first activation, closes itself when done, and reports through DialogResult: OK, or Abort
-''' when the workbook could not be opened for writing. The screen stays current only through the
+''' when the workbook could not be opened for writing or the update failed. The screen stays current only through the
 ''' Refresh and DoEvents calls scattered through the steps.
 ''' </summary>
 Public Class ConvertExcelForm
@@ -94,9 +94,8 @@ Public Class ConvertExcelForm
         ' explain.
         Dim result As Boolean = False
 
+        Dim c1XLBook1 As C1.C1Excel.C1XLBook = New C1.C1Excel.C1XLBook()
         Try
-
-            Dim c1XLBook1 As C1.C1Excel.C1XLBook = New C1.C1Excel.C1XLBook()
 
             'ファイルが開けるか確認してからロードする。
             Try
@@ -108,9 +107,9 @@ Public Class ConvertExcelForm
                 fs.Dispose()
             Catch ex As Exception
                 MessageBox.Show("エクセルファイルにアクセスできません。" & vbLf & "ファイルを開いている場合は閉じてから実行してください。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                ' This is the only path that makes ReadExcelFile return False, and with it the
-                ' only way Activated reports Abort. Exceptions later in the function are caught,
-                ' and the function still returns True.
+                ' This path, like an exception later in the function, makes ReadExcelFile return
+                ' False, and with it makes Activated report Abort.
+                c1XLBook1.Dispose()
                 Return (False)
             End Try
 
@@ -163,8 +162,8 @@ Public Class ConvertExcelForm
                 ' only UpdateColumn_S and UpdateGirder_S add to.
                 flag = UpdateProfileSheet(c1XLBook1)
 
-                ' This runs after every edit and immediately before Save. Every sheet except 柱 and
-                ' 梁 has Load called on it here.
+                ' This runs after every edit and immediately before Save. Every sheet except 柱,
+                ' 梁 and 断面形状 has Load called on it here.
                 LoadAnotherXLSheet(c1XLBook1)
 
                 Me.GuageLbl2.Text = "エクセルファイル保存中..."
@@ -179,7 +178,9 @@ Public Class ConvertExcelForm
             c1XLBook1.Dispose()
 
         Catch ex As Exception
-
+            c1XLBook1.Dispose()
+            MessageBox.Show(ex.Message)
+            Return (False)
         End Try
 
         result = True
@@ -371,10 +372,10 @@ Public Class ConvertExcelForm
                                 Call ProfileName_Dictionary.Add(buf, kai)
 
                                 ' NewProfileIndex only moves down here. Each row lowers it by at
-                                ' least one, or to that row's index when that is smaller. New
+                                ' least one, or to one below that row's index when that is smaller. New
                                 ' profiles found during the updates take indices from this value
                                 ' downward.
-                                NewProfileIndex = Math.Min(NewProfileIndex - 1, kai)
+                                NewProfileIndex = Math.Min(NewProfileIndex - 1, kai - 1)
                             End If
                         End If
                     End If
@@ -2738,7 +2739,7 @@ Public Class ConvertExcelForm
 
     End Function
 
-    ''' <summary>柱・梁以外のシートを読み込む</summary>
+    ''' <summary>柱・梁・断面形状以外のシートを読み込む</summary>
     ''' <param name="c1XLBook1"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
@@ -2748,15 +2749,19 @@ Public Class ConvertExcelForm
 
         Dim sheet As C1.C1Excel.XLSheet
 
-        ' Every sheet except 柱 and 梁 has Load called with ExcelPath, including sheets already
+        ' Every sheet except 柱, 梁 and 断面形状 has Load called with ExcelPath, including sheets already
         ' fetched through GetXLSheet. The return value is the last sheet loaded, or Nothing when
-        ' the book holds only those two sheets; ReadExcelFile does not use it.
+        ' the book holds only those sheets; ReadExcelFile does not use it.
         For Each sheet In c1XLBook1.Sheets
             If sheet.Name = "柱" Then
                 Continue For
             End If
 
             If sheet.Name = "梁" Then
+                Continue For
+            End If
+
+            If sheet.Name = "断面形状" Then
                 Continue For
             End If
             result = sheet
