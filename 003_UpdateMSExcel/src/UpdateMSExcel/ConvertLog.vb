@@ -72,6 +72,7 @@ Public Class Convertlog
             If rtn = MsgBoxResult.Yes Then
                 t = New LogForm
                 t.ShowDialog()
+                t.Dispose()
             End If
         End If
     End Sub
