@@ -34,18 +34,18 @@ Public Class ConvertSR
             Convertlog.ConvLog.AddItem("***** " & ApplicationName & " 変換開始 (" & CStr(sTime) & ") *****")
             t2 = New GetMaterialsForm
             RET = t2.ShowDialog()
-            If RET <> System.Windows.Forms.DialogResult.OK Then
-                Exit Function
-            End If
             t2.Dispose()
             t2 = Nothing
-            t3 = New MakeBuzaiForm
-            RET = t3.ShowDialog()
             If RET <> System.Windows.Forms.DialogResult.OK Then
                 Exit Function
             End If
+            t3 = New MakeBuzaiForm
+            RET = t3.ShowDialog()
             t3.Dispose()
             t3 = Nothing
+            If RET <> System.Windows.Forms.DialogResult.OK Then
+                Exit Function
+            End If
 
             ConvertBuzai = False
             '********************************************************
@@ -53,11 +53,11 @@ Public Class ConvertSR
             '********************************************************
             t = New ConvertExcelForm
             RET = t.ShowDialog()
+            t.Dispose()
+            t = Nothing
             If RET <> System.Windows.Forms.DialogResult.OK Then
                 Exit Function
             End If
-            t.Dispose()
-            t = Nothing
             ErrorStop = False
 
             ' 処理が終わったらログを表示する
