@@ -34,6 +34,7 @@ Public Class LogForm
         If ExecSwitch1 = True Then Exit Sub
         ' Flag blocks re-entry while a save is in progress.
         ExecSwitch1 = True
+        Try
 
         'ファイル名指定ダイアログ
         Dim OutFPATH As String
@@ -52,6 +53,7 @@ Public Class LogForm
                 Dim Lines() As String = Tbox.Lines
                 Dim fn As Integer = FreeFile()
                 FileSystem.FileOpen(fn, OutFPATH, OpenMode.Output)
+                Try
                 Dim i As Long = 0
                 ' Empty log text gives an empty Lines array with UBound -1, so the loop is skipped
                 ' and an empty file is written.
@@ -60,11 +62,15 @@ Public Class LogForm
                 Next i
 
                 '
-                FileClose(fn)
+                Finally
+                    FileClose(fn)
+                End Try
             End If
         End If
         '
+        Finally
         ExecSwitch1 = False
+        End Try
 
     End Sub
 
