@@ -419,8 +419,8 @@ Public Class MainForm
         ' データ読込
         Dim constFoam As New ReadDataForm
         RetWindow = constFoam.ShowDialog()
-        ' ReadDataForm is disposed and the conversion runs only when the dialog returns OK. Any
-        ' other result still returns True.
+        ' ReadDataForm is disposed whatever the dialog returns; the conversion runs only when it
+        ' returns OK. Any other result still returns True.
         If RetWindow = DialogResult.OK Then
             constFoam.Dispose()
             constFoam = Nothing
@@ -429,6 +429,8 @@ Public Class MainForm
             Dim ret As Boolean
             ret = ConvertSR.Convert_new()
 
+        Else
+            constFoam.Dispose()
         End If
         Return True
     End Function
@@ -548,10 +550,12 @@ Public Class MainForm
         'データ更新処理
         Dim constFoam As New ConvertExcelForm
         RetWindow = constFoam.ShowDialog()
-        ' The form is disposed only when it returns OK.
+        ' The form is disposed whatever it returns.
         If RetWindow = DialogResult.OK Then
             constFoam.Dispose()
             constFoam = Nothing
+        Else
+            constFoam.Dispose()
         End If
 
     End Function
