@@ -187,7 +187,7 @@ Partial Public Class MakeBuzaiForm
         End If
 
         '小梁じゃない
-        If Not StaFile = "SCGSTA" Then
+        If Not MyboxLib.NoSpc(StaFile) = "SCGSTA" Then
 
             '通り芯
             If ExcelData.SS3Datas_Girder_Grid.ContainsKey(String.Format("{0}-{1}-{2}-{3}-{4}", St, SIRCADdata.Tnam.X(SIRCADdata.SGH.STX), SIRCADdata.Tnam.X(SIRCADdata.SGH.ENX), _
@@ -318,7 +318,7 @@ Partial Public Class MakeBuzaiForm
             '＊＊＊図符なし梁 FGGSTA　を検索
             For j As Integer = 1 To SIRCADdata.FGGpoi.Rec.GetLongLength(1)
                 If SIRCADdata.FGGpoi.Fugo(j) = Fgo Then
-                    If SIRCADdata.FGGpoi.Rec(1, j) = 0 Then Continue For
+                    If SIRCADdata.FGGpoi.Rec(z, j) = 0 Then Continue For
                     SetRGstaData = SIRCADdata.FGGpoi.Rec(z, j)
                     SIRCADdata.RGS = SIRCADdata.FGGsta(SetRGstaData)
                     Exit For
