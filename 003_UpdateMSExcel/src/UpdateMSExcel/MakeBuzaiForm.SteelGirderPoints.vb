@@ -181,7 +181,7 @@ HashiraCheckEnd:
             ei = SIRCADdata.PolygonArrayNew(PolyRec).SolidNum
             For ej = 1 To ei Step 3
                 CountHaiti = CountHaiti + 1
-                Dim nResLeftRightOrCenter As Integer = SIRCADdata.PolygonArrayNew(PolyRec).SolidN(ej).PointFlag
+                Dim nResLeftRightOrCenter As Integer = SIRCADdata.PolygonArrayNew(PolyRec).SolidN(ej + 1).PointFlag
                 Dim nLeftRightOrCenter As Integer
                 nLeftRightOrCenter = nResLeftRightOrCenter
                 ' A PointFlag of 0 counts as centre. Only 1, 2 or 3 select a segment, and other
@@ -375,8 +375,8 @@ HashiraCheckEnd:
                                     RArighaiti = False   '右上に配置柱がない
                                     RSKBhaiti = False   '右下に配置柱がない
                                 Else
-                                    RArighaiti = True    '右上に配置柱がある
-                                    RSKBhaiti = False   '右下に配置柱がない
+                                    RArighaiti = False   '右上に配置柱がない
+                                    RSKBhaiti = True    '右下に配置柱がある
                                 End If
                             Else
                                 If SIRCADdata.SGhai(ENX, STY, ZZ, Ntxy).STX = 0 And SIRCADdata.SGhai(ENX, STY, ZZ, Ntxy).STY = 0 And SIRCADdata.SGhai(ENX, STY, ZZ, Ntxy).ENX = 0 And SIRCADdata.SGhai(ENX, STY, ZZ, Ntxy).ENY = 0 Then
@@ -393,7 +393,7 @@ HashiraCheckEnd:
                         End If
                         If RArighaiti = True And RSKBhaiti = True Then
                             strOCI = "ICI"
-                        ElseIf RSKBhaiti = False And RArighaiti = True Then
+                        ElseIf RSKBhaiti = True And RArighaiti = False Then
                             strOCI = "ICO"
                         ElseIf RSKBhaiti = False And RArighaiti = False Then
                             strOCI = "OCO"
@@ -472,8 +472,8 @@ HashiraCheckEnd:
         ''' </summary>
         Private Sub CheckHaunch(ByVal PolyRec As Integer)
             Try
-                Dim LeftHaunchAndBasicBaseKinkResult As Boolean = True
-                Dim RightHaunchAndBasicBaseKinkResult As Boolean = True
+                Dim LeftHaunchAndBasicBaseKinkResult As Boolean = False
+                Dim RightHaunchAndBasicBaseKinkResult As Boolean = False
                 Dim LeftHaunchIndex As Integer = 0
                 Dim RightHaunchIndex As Integer = 0
                 ' Only these section type codes are treated as haunches.
