@@ -248,20 +248,20 @@ Partial Public Class MakeBuzaiForm
 
 
             Case "KABEGHAI"
-                ScadTool.AGhiRec(HaiRec, Hz, Hx, YukaZ, Heichi)
 
 
                 Dim ujSin As Double = 0
                 Dim ujCor As Double = 0
                 ujSin = SinEx - SinSx
                 ujCor = SinEy - SinSy
-                ' In this branch the Heichi set by AGhiRec is replaced by this test before it
+                ' In this branch AGhiRec, called after this test, sets the Heichi that
                 ' indexes KABEhai.
                 If ujSin >= ujCor Then
                     Heichi = 0
                 Else
                     Heichi = 1
                 End If
+                ScadTool.AGhiRec(HaiRec, Hz, Hx, YukaZ, Heichi)
                 '
                 SIRCADdata.KABEH = SIRCADdata.KABEhai(Hz, Hx, YukaZ, Heichi)
                 SibouLX = SIRCADdata.KABEH.Xi
@@ -550,10 +550,9 @@ SkipKHLoop:
         Dim Hx2 As Integer = 0
         Dim Hz2 As Integer = 0
         Hz2 = YukaZ
-        ' Start and end are not reordered here, so when STX > ENX or STY > ENY no cell is tested
-        ' and the brace counts as outside the area.
-        For Hx = SIRCADdata.YUKAH.STX To SIRCADdata.YUKAH.ENX
-            For Hz = SIRCADdata.YUKAH.STY To SIRCADdata.YUKAH.ENY
+        ' Each range is taken low to high, so the cells are tested whichever end is larger.
+        For Hx = Math.Min(SIRCADdata.YUKAH.STX, SIRCADdata.YUKAH.ENX) To Math.Max(SIRCADdata.YUKAH.STX, SIRCADdata.YUKAH.ENX)
+            For Hz = Math.Min(SIRCADdata.YUKAH.STY, SIRCADdata.YUKAH.ENY) To Math.Max(SIRCADdata.YUKAH.STY, SIRCADdata.YUKAH.ENY)
                 If ScadTool.CheckConvertArea(Hx, Hz, YukaZ, SIRCADdata.ConvAllSkeleton) = True Then
                     FoundArea = True
 
@@ -766,8 +765,8 @@ SkipKaiten:
         SIRCADdata.VBS = SIRCADdata.VBRAsta(StaRec)
         '
         '筋交いはつねに符号は１つと考える
-        For Hx = SIRCADdata.VBRAH.STX To SIRCADdata.VBRAH.ENX
-            For Hz = SIRCADdata.VBRAH.STY To SIRCADdata.VBRAH.ENY
+        For Hx = Math.Min(SIRCADdata.VBRAH.STX, SIRCADdata.VBRAH.ENX) To Math.Max(SIRCADdata.VBRAH.STX, SIRCADdata.VBRAH.ENX)
+            For Hz = Math.Min(SIRCADdata.VBRAH.STY, SIRCADdata.VBRAH.ENY) To Math.Max(SIRCADdata.VBRAH.STY, SIRCADdata.VBRAH.ENY)
                 If ScadTool.CheckConvertArea(Hx, Hz, YukaZ, SIRCADdata.ConvAllSkeleton) = True Then
                     FoundArea = True
                 End If
