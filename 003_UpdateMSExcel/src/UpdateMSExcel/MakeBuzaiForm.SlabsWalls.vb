@@ -469,9 +469,9 @@ Partial Public Class MakeBuzaiForm
                 '============================
                 DX = SinEx - SinSx
                 DY = SinEy - SinSy
-                ' Signed differences are compared, not lengths. A wall drawn toward −X (DX −5000,
-                ' DY 0) gets LineNo 1, the same as a wall drawn toward +Y.
-                If DY <= DX Then
+                ' Lengths are compared, not signed differences. A wall drawn toward −X (DX −5000,
+                ' DY 0) gets LineNo 0, the same as a wall drawn toward +X.
+                If Math.Abs(DY) <= Math.Abs(DX) Then
                     LineNo = 0
                 Else
                     LineNo = 1
