@@ -344,7 +344,7 @@ Partial Public Class MakeBuzaiForm
                             UU2y = DRy(6) + (DRy(1) - DRy(5))
                             ' DRx(3) − 1000 with DRy(3) only adds a second point, fixing a line of
                             ' constant Y through DR(3). The 1000 sets no length.
-                            Call CalcFigure.CalcCross(UU1x, UU1y, UU2x, UU2y, PointData(2).X, PointData(2).Y, DRx(3) - 1000, DRy(3), DRx(7), DRy(7))
+                            Call CalcFigure.CalcCross(UU1x, UU1y, UU2x, UU2y, DRx(3), DRy(3), DRx(3) - 1000, DRy(3), DRx(7), DRy(7))
                             B22 = LL * 2
                             Call CalcFigure.CalcMove(DRx(7), DRy(7), PointData(2).X, PointData(2).Y, PointData(1).X, PointData(1).Y, B22, DRx(8), DRy(8))
                             Call CalcFigure.CalcCross(DRx(6), DRy(6), DRx(7), DRy(7), DRx(1), DRy(1), DRx(3), DRy(3), DRx(9), DRy(9))
@@ -603,6 +603,7 @@ Partial Public Class MakeBuzaiForm
                             H2 = B22
                             B22 = Sqrt((DRx(1) - DRx(8)) ^ 2 + (DRy(1) - DRy(8)) ^ 2)
                             H3 = B22
+                            GoTo TESUUJI
                         ElseIf ColType = 2 Then
                             ' Type 2 takes its bottom centre from CR and UpH 10 and 11, and its
                             ' top centre from CR and UpH 5 and 6.
@@ -1006,13 +1007,14 @@ Partial Public Class MakeBuzaiForm
                         Else
                             ColType = 5
                         End If
+                        GoTo TESUUJI
                     ' Any other NanameFlag leaves the column as one rotated solid. The ByRef
                     ' outputs are untouched apart from BB and DD.
                     Case Else
                 End Select
             End If
         End If
-        ' Every path except the KakaiFlag reject reaches here. It writes Polyn back into
+        ' Every path except the KakaiFlag reject and the two splits above reaches here. It writes Polyn back into
         ' PolygonArrayNew(PolyRec), replacing its SolidNum and all of its point arrays.
         PolygonArrayNew(PolyRec).SolidNum = Polyn.SolidNum
         ReDim PolygonArrayNew(PolyRec).SolidN(Polyn.SolidNum)
