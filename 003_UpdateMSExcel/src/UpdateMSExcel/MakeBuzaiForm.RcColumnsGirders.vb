@@ -249,7 +249,7 @@ Partial Public Class MakeBuzaiForm
 
         '"C/FGGSTA"は小梁配筋であり、梁配置とは対応しない？
         '大梁座標取得関連
-        If staFile = "CGGSTA" Or staFile = "CFGSTA" Then
+        If MyboxLib.NoSpc(staFile) = "CGGSTA" Or MyboxLib.NoSpc(staFile) = "CFGSTA" Then
             '何もしない
         Else
             ' The key is floor-startX-endX-startY-endY using grid names, for example
