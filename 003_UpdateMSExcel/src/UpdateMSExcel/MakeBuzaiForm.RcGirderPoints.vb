@@ -451,8 +451,8 @@ Jump1:
                     Danmen(3).LDD = SIRCADdata.RGS.CDD
                     Danmen(3).RBB = SIRCADdata.RGS.RBB
                     Danmen(3).RDD = SIRCADdata.RGS.RDD
-                    Danmen(2).Length = SIRCADdata.RGS.LLL
-                    Danmen(3).Length = SIRCADdata.RGS.LLL
+                    Danmen(2).Length = SIRCADdata.RGS.RLL
+                    Danmen(3).Length = SIRCADdata.RGS.RLL
                 ElseIf Va_haiti2 = True And Va_haiti = False Then
                     strOCI = "ICO"
                     '始端のリセット
