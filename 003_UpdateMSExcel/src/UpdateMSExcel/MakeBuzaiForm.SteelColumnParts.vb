@@ -285,8 +285,8 @@ Partial Public Class MakeBuzaiForm
                 Next l
             Next j
             For j = XHani To KosaKosu
-                If j = XHani Then TopMaxX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(1).X
-                If j = XHani Then TopMaxY = PolygonArrayNew(PolyRec).SolidN(j).XYZ(1).Y
+                If j = XHani Then TopMaxX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(5).X
+                If j = XHani Then TopMaxY = PolygonArrayNew(PolyRec).SolidN(j).XYZ(5).Y
                 For l = 5 To 8
                     WorkX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(l).X
                     If TopMaxX <= WorkX Then
@@ -350,6 +350,7 @@ Partial Public Class MakeBuzaiForm
                 TopMaxX = 0 : TopMaxY = 0
                 TopMinX = 0 : TopMinY = 0
                 WorkX = 0 : WorkY = 0
+                AllBotL = 0 : AllTopL = 0
                 For j = XHani + 3 To XHani + 6
                     If j = XHani + 3 Then BotMaxX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(1).X
                     If j = XHani + 3 Then BotMaxY = PolygonArrayNew(PolyRec).SolidN(j).XYZ(1).Y
@@ -380,8 +381,8 @@ Partial Public Class MakeBuzaiForm
                     Next l
                 Next j
                 For j = XHani + 3 To XHani + 6
-                    If j = XHani + 3 Then TopMaxX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(1).X
-                    If j = XHani + 3 Then TopMaxY = PolygonArrayNew(PolyRec).SolidN(j).XYZ(1).Y
+                    If j = XHani + 3 Then TopMaxX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(5).X
+                    If j = XHani + 3 Then TopMaxY = PolygonArrayNew(PolyRec).SolidN(j).XYZ(5).Y
                     For l = 5 To 8
                         WorkX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(l).X
                         If TopMaxX <= WorkX Then
@@ -395,7 +396,7 @@ Partial Public Class MakeBuzaiForm
                     Next l
                 Next j
                 For j = XHani + 3 To XHani + 6
-                    If j = XHani + 3 Then TopMinX = TopMaxY
+                    If j = XHani + 3 Then TopMinX = TopMaxX
                     If j = XHani + 3 Then TopMinY = TopMaxY
                     For l = 5 To 8
                         WorkX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(l).X
@@ -448,10 +449,11 @@ Partial Public Class MakeBuzaiForm
                 TopMaxX = 0 : TopMaxY = 0
                 TopMinX = 0 : TopMinY = 0
                 WorkX = 0 : WorkY = 0
+                AllBotL = 0 : AllTopL = 0
                 For j = XHani To KosaKosu
-                    ' Solids 4 to 6 are skipped by absolute index. With SS = 1 these are the three
-                    ' solids averaged above, which leaves solids 1 to 3 and 7 in the bounding box.
-                    If j <> 4 AndAlso j <> 5 AndAlso j <> 6 Then
+                    ' Solids XHani + 3 to XHani + 5 are skipped. These are the three solids averaged
+                    ' above, which leaves the first three and the seventh in the bounding box.
+                    If j <> XHani + 3 AndAlso j <> XHani + 4 AndAlso j <> XHani + 5 Then
                         If j = XHani Then BotMaxX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(1).X
                         If j = XHani Then BotMaxY = PolygonArrayNew(PolyRec).SolidN(j).XYZ(1).Y
                         For l = 1 To 4
@@ -468,7 +470,7 @@ Partial Public Class MakeBuzaiForm
                     End If
                 Next j
                 For j = XHani To KosaKosu
-                    If j <> 4 AndAlso j <> 5 AndAlso j <> 6 Then
+                    If j <> XHani + 3 AndAlso j <> XHani + 4 AndAlso j <> XHani + 5 Then
                         If j = XHani Then BotMinX = BotMaxX
                         If j = XHani Then BotMinY = BotMaxY
                         For l = 1 To 4
@@ -484,9 +486,9 @@ Partial Public Class MakeBuzaiForm
                     End If
                 Next j
                 For j = XHani To KosaKosu
-                    If j <> 4 AndAlso j <> 5 AndAlso j <> 6 Then
-                        If j = XHani + 3 Then TopMaxX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(1).X
-                        If j = XHani + 3 Then TopMaxY = PolygonArrayNew(PolyRec).SolidN(j).XYZ(1).Y
+                    If j <> XHani + 3 AndAlso j <> XHani + 4 AndAlso j <> XHani + 5 Then
+                        If j = XHani Then TopMaxX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(5).X
+                        If j = XHani Then TopMaxY = PolygonArrayNew(PolyRec).SolidN(j).XYZ(5).Y
                         For l = 5 To 8
                             WorkX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(l).X
                             If TopMaxX <= WorkX Then
@@ -501,9 +503,9 @@ Partial Public Class MakeBuzaiForm
                     End If
                 Next j
                 For j = XHani To KosaKosu
-                    If j <> 4 AndAlso j <> 5 AndAlso j <> 6 Then
-                        If j = XHani + 3 Then TopMinX = TopMaxY
-                        If j = XHani + 3 Then TopMinY = TopMaxY
+                    If j <> XHani + 3 AndAlso j <> XHani + 4 AndAlso j <> XHani + 5 Then
+                        If j = XHani Then TopMinX = TopMaxX
+                        If j = XHani Then TopMinY = TopMaxY
                         For l = 5 To 8
                             WorkX = PolygonArrayNew(PolyRec).SolidN(j).XYZ(l).X
                             If TopMinX > WorkX Then
@@ -558,9 +560,9 @@ Partial Public Class MakeBuzaiForm
             Dim px9 As Double
             Dim py9 As Double
             Dim rad As Double
-            px7 = (px1 - px2) / 2 : py7 = (py1 - py2) / 2
-            px8 = (px3 - px4) / 2 : py8 = (py3 - py4) / 2
-            px9 = (px5 - px6) / 2 : py9 = (py5 - py6) / 2
+            px7 = (px1 + px2) / 2 : py7 = (py1 + py2) / 2
+            px8 = (px3 + px4) / 2 : py8 = (py3 + py4) / 2
+            px9 = (px5 + px6) / 2 : py9 = (py5 + py6) / 2
             ' Only the sign of rad is used. Zero is not greater than 0, so it takes the Else side.
             rad = CalcFigure.LinePointDist(px7, py7, px8, py8, px9, py9)
 
@@ -606,9 +608,9 @@ Partial Public Class MakeBuzaiForm
             Dim px9 As Double
             Dim py9 As Double
             Dim rad As Double
-            px7 = (px1 - px2) / 2 : py7 = (py1 - py2) / 2
-            px8 = (px3 - px4) / 2 : py8 = (py3 - py4) / 2
-            px9 = (px5 - px6) / 2 : py9 = (py5 - py6) / 2
+            px7 = (px1 + px2) / 2 : py7 = (py1 + py2) / 2
+            px8 = (px3 + px4) / 2 : py8 = (py3 + py4) / 2
+            px9 = (px5 + px6) / 2 : py9 = (py5 + py6) / 2
             rad = CalcFigure.LinePointDist(px7, py7, px8, py8, px9, py9)
 
             ' "-" gives T4, plus T2 when rad > 0. Any other value gives T3, plus T1 when rad > 0.
