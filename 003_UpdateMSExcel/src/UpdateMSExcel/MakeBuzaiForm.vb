@@ -242,7 +242,7 @@ Partial Public Class MakeBuzaiForm
             MessageBox.Show("部材の変換に失敗しました", "エラー")
         End Try
 
-        MakeBuzai = True
+        Return MakeBuzai
 
     End Function
 
