@@ -377,8 +377,8 @@ Partial Public Class MakeBuzaiForm
         ConvCnt = 0
 
         ii = 1
-        ' Every element from 1 to ConvMax is converted in this pass. The area check above only
-        ' feeds the progress count.
+        ' Only the elements inside the conversion area are converted in this pass, matching the
+        ' progress count above.
         Do While ii <= ConvMax
             Dim Sti_SRC As Integer, Eni_SRC As Integer
             Dim Stj_SRC As Integer, Enj_SRC As Integer
@@ -389,7 +389,7 @@ Partial Public Class MakeBuzaiForm
             Enj_SRC = Detail3DArrayNew_Col(ii).EnY
             Stz_SRC = Detail3DArrayNew_Col(ii).StZ
             Enz_SRC = Detail3DArrayNew_Col(ii).EnZ
-            ifExec = True
+            ifExec = CheckConvertArea(Sti_SRC, Stj_SRC, Stz_SRC, ConvAllRebar)
             If ifExec = True Then
                 ConvCnt = ConvCnt + 1
                 Guage.Value = ConvCnt
