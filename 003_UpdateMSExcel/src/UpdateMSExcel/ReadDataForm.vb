@@ -60,7 +60,7 @@ Public Class ReadDataForm
 
     ''' <summary>
     ''' Steps run in a fixed order and the first failure skips the rest. Returns False after a
-    ''' message, or False with no message when a step throws.
+    ''' message, also when a step throws.
     ''' </summary>
     Private Function ReadSircadData() As Boolean
 
@@ -124,6 +124,7 @@ end_Read:
             End If
         Catch ex As Exception
             Dim szWork As String = ""
+            MsgBox("データを読み込めませんでした！！！" & vbCrLf & ex.Message, vbOKOnly + vbExclamation, "")
         End Try
 
         Return blnRead
