@@ -193,6 +193,7 @@ Partial Public Class SIRCADReadHAI
                 Dim strm As Integer = FreeFile()
 
                 FileOpen(strm, FilPath, OpenMode.Binary)
+                Try
                 ' 1回目読込みレコード数取得
 
                 Dim I As Integer
@@ -316,8 +317,10 @@ Partial Public Class SIRCADReadHAI
 
                 Next J
 
+                Finally
                 Dim strmA() As Integer = {strm}
                 FileClose(strmA)
+                End Try
             End If
 
             flg = True
@@ -358,6 +361,7 @@ Partial Public Class SIRCADReadHAI
                 Dim strm As Integer = FreeFile()
 
                 FileOpen(strm, FilPath, OpenMode.Binary)
+                Try
                 ' 1回目読込みレコード数取得
 
                 ' ダミーのCustRec()を宣言（レコードヘッダ読込み用）
@@ -446,8 +450,10 @@ Partial Public Class SIRCADReadHAI
 
                 Next J
 
+                Finally
                 Dim strmA() As Integer = {strm}
                 FileClose(strmA)
+                End Try
             End If
 
             flg = True
