@@ -299,13 +299,17 @@ Partial Public Class SIRCADReadHAI
 
                 ' Also reached when the file is absent, leaving only XWhai(0, 0) and XWnum(0).
                 Access3XWThai = True
-                DataIO.ReadOut("XWTHAI_1")
             End If
 
         Catch ex As Exception
             Dim stMsg As String = ""
         Finally
-            FileClose(FN)
+            If FN > 0 Then
+                FileClose(FN)
+            End If
+            If WDTHAIFILEX <> "" Then
+                DataIO.ReadOut("XWTHAI_1")
+            End If
         End Try
 
 
