@@ -248,7 +248,7 @@ Partial Public Class SIRCADReadHAI
         '--------------------------------------------------------------------------------
         '   終了処理
         '--------------------------------------------------------------------------------
-        If ColFlag = True Or GirFlag = True Or KisFlag = True Or KuiFlag = True Then
+        If ErrFlag = False And ColFlag = True And GirFlag = True And KisFlag = True And KuiFlag = True Then
             bReturn = True
         End If
         ReadDetailArrayNew = bReturn
@@ -334,7 +334,7 @@ Partial Public Class SIRCADReadHAI
                 End Try
             End If
 
-            DataIO.ReadOut("$MateFileConc")
+            DataIO.ReadOut("$MateFileBar")
         End If
         '--------------------------------------------------------------------------------
         '   終了処理
