@@ -35,5 +35,16 @@ Public Class JobTests
             Assert.Equal({0S, 0S, 0S}, {BitConverter.ToInt16(header, 0), BitConverter.ToInt16(header, 6), BitConverter.ToInt16(header, 12)})
             Assert.Equal({5, 1}, {BitConverter.ToInt32(header, 2), BitConverter.ToInt32(header, 8)})
         Next
+
+        ' A header file that cannot be read stops the read with a message and is closed again.
+        Dim broken As New TestJob()
+        Dim kei001 As String = Path.Combine(broken.Job, "KEI001.job")
+        File.WriteAllLines(kei001, {"test job", "two"})
+        Dim seen As New List(Of String)
+        Using dialogs As New Dialogs(Sub(f, text) If f.GetType().Name = "MessageBoxForm" Then seen.Add(text) : Dialogs.Click(f, "OK"))
+            MainForm.Convert_SircadData(broken.JobPath)
+        End Using
+        Assert.Equal({"データを読み込めませんでした！！！"}, seen)
+        File.Open(kei001, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
     End Sub
 End Class

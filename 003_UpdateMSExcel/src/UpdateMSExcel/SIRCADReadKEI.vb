@@ -106,6 +106,7 @@ Public Class SIRCADReadKEI
                     Else
                         fno = FreeFile()
                         FileOpen(fno, tname, OpenMode.Input)
+                        On Error GoTo CloseKEI001
                         Dat.Title = LineInput(fno)
                         Input(fno, Dat.Type)
                         Input(fno, Dat.Xspan)
@@ -130,6 +131,11 @@ Public Class SIRCADReadKEI
 
             Case 1
         End Select
+        Exit Sub
+CloseKEI001:
+        Dim ex As Exception = Err.GetException()
+        FileClose(fno)
+        Throw ex
     End Sub
 
 
@@ -151,6 +157,7 @@ Public Class SIRCADReadKEI
                     Else
                         fno = FreeFile()
                         FileOpen(fno, tname, OpenMode.Input)
+                        Try
                         ' Exactly Xnum, Ynum and Znum values must be present. A short file makes
                         ' Input throw, which turns ReadSpan's result into False.
                         For i = 1 To Xnum
@@ -163,7 +170,9 @@ Public Class SIRCADReadKEI
                             Input(fno, Dat.Zspan(k))
                         Next k
 
-                        FileClose(fno)
+                        Finally
+                            FileClose(fno)
+                        End Try
                     End If
                     DataIO.ReadOut("KEI002")
                 End If
@@ -184,10 +193,12 @@ Public Class SIRCADReadKEI
                     If Dir(tname) <> "" Then
                         fno = FreeFile()
                         FileOpen(fno, tname, OpenMode.Input)
-                        Input(fno, TosiKubun)
-                        Input(fno, TosiHoko)
-
-                        FileClose(fno)
+                        Try
+                            Input(fno, TosiKubun)
+                            Input(fno, TosiHoko)
+                        Finally
+                            FileClose(fno)
+                        End Try
                     End If
                     DataIO.ReadOut("KEI101")
                 End If
@@ -212,8 +223,11 @@ Public Class SIRCADReadKEI
                     If Dir(tname) <> "" Then
                         fno = FreeFile()
                         FileOpen(fno, tname, OpenMode.Input)
-                        Input(fno, Dat)
-                        FileClose(fno)
+                        Try
+                            Input(fno, Dat)
+                        Finally
+                            FileClose(fno)
+                        End Try
                     End If
                     DataIO.ReadOut("KEI102")
                 End If
@@ -233,9 +247,11 @@ Public Class SIRCADReadKEI
                     If Dir(tname) <> "" Then
                         fno = FreeFile()
                         FileOpen(fno, tname, OpenMode.Input)
-                        Input(fno, UseFlag)
-
-                        FileClose(fno)
+                        Try
+                            Input(fno, UseFlag)
+                        Finally
+                            FileClose(fno)
+                        End Try
                     End If
                     DataIO.ReadOut("KEI201")
                 End If
