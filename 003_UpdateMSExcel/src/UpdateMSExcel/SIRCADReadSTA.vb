@@ -145,8 +145,8 @@ Public Class SIRCADReadSTA
 
     ''' <summary>
     ''' Loads the OWWpoi/OWWsta pair into SIRCADdata.BWWpoi and BWWsta, using 256-byte STA records.
-    ''' It returns True once both files were found and both reads were attempted. A read error sets
-    ''' ErrFlag but not the result, so the tables may hold only the records read before the error.
+    ''' It returns True once both files were found and both reads succeeded. A read error sets
+    ''' ErrFlag and makes the result False, and the tables may hold only the records read before the error.
     ''' </summary>
     Public Shared Function Access3BWsta() As Boolean
 
@@ -234,7 +234,7 @@ Public Class SIRCADReadSTA
                     End Try
                     '------------------------------------------
 
-                    ReturnC = True
+                    ReturnC = Not ErrFlag
                 End If
                 DataIO.ReadOut("OWWsta")
             End If
@@ -543,8 +543,8 @@ Public Class SIRCADReadSTA
 
     ''' <summary>
     ''' Loads KKKPOI/KKKSTA into SIRCADdata.KKKpoi and KKKsta, using 128-byte STA records. It
-    ''' returns True once both files were found and both reads were attempted. The Boolean carries
-    ''' no error state: after a read error the tables keep whatever was read before the failure.
+    ''' returns True once both files were found and both reads succeeded. After a read error it
+    ''' returns False, and the tables keep whatever was read before the failure.
     ''' </summary>
     Public Shared Function Access3KKsta() As Boolean
 
@@ -636,7 +636,7 @@ Public Class SIRCADReadSTA
                     End Try
                     '------------------------------------------
 
-                    ReturnC = True
+                    ReturnC = Not ErrFlag
                 End If
                 DataIO.ReadOut("KKKSTA")
             End If
@@ -1447,8 +1447,8 @@ Public Class SIRCADReadSTA
 
     ''' <summary>
     ''' Loads SSSPOI/SSSSTA into SIRCADdata.SLBpoi and SLBsta, using 256-byte STA records. It
-    ''' returns True once both files were found. A read error does not change the result and leaves
-    ''' the tables partly filled.
+    ''' returns True once both files were found and read. A read error makes the result False and
+    ''' leaves the tables partly filled.
     ''' </summary>
     Public Shared Function Access3SLsta() As Boolean
 
@@ -1554,7 +1554,7 @@ Public Class SIRCADReadSTA
                     End Try
                     '------------------------------------------
 
-                    ReturnC = True
+                    ReturnC = Not ErrFlag
                 End If
                 DataIO.ReadOut("SSSSTA")
             End If
@@ -1685,7 +1685,7 @@ Public Class SIRCADReadSTA
 
     ''' <summary>
     ''' Loads VOIDPOI/VOIDSTA into SIRCADdata.VOIDpoi and VOIDsta, using 256-byte STA records. It
-    ''' returns True once both files were found, and a read error does not change the result.
+    ''' returns True once both files were found and read, and False after a read error.
     ''' </summary>
     Public Shared Function Access3VOIDsta() As Boolean
 
@@ -1838,7 +1838,7 @@ Public Class SIRCADReadSTA
                     End Try
                     '-------------------------------------------
 
-                    ReturnC = True
+                    ReturnC = Not ErrFlag
                 End If
                 DataIO.ReadOut("VOIDSTA")
             End If
@@ -1851,7 +1851,7 @@ Public Class SIRCADReadSTA
 
     ''' <summary>
     ''' Loads WWWpoi/WWWsta into SIRCADdata.WWWpoi and WWWsta, using 128-byte STA records. It
-    ''' returns True once both files were found, and read errors do not change the result.
+    ''' returns True once both files were found and read, and False after a read error.
     ''' </summary>
     Public Shared Function Access3WWsta() As Boolean
 
@@ -1940,7 +1940,7 @@ Public Class SIRCADReadSTA
                     End Try
                     '------------------------------------------
 
-                    ReturnC = True
+                    ReturnC = Not ErrFlag
                 End If
                 DataIO.ReadOut("WWWsta")
             End If
