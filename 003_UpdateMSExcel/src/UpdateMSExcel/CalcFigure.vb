@@ -849,13 +849,13 @@ CheckPoint10005:
             '共線
             i_Ret = False
         Else
-            Dim VarArea As Double
-            VarArea = PointPointDist((X1 + X2) / 2, (Y1 + Y2) / 2, X3, Y3)
+            Dim MidDist As Double
+            MidDist = PointPointDist((X1 + X2) / 2, (Y1 + Y2) / 2, X3, Y3)
             ' Shortcut: when P3's distance from the midpoint of P1P2 equals half its length, P3
             ' lies on the circle with P1P2 as its diameter, so that midpoint is the centre.
             ' Example: (0,0), (2,0) and (1,1) give centre (1,0) and radius 1.
-            If (VarArea <> System.Double.MaxValue) AndAlso (System.Math.Abs(VarArea - PointPointDist(X1, Y1, X2, Y2) / 2) <= 0.0001) Then
-                Rr = VarArea
+            If (System.Math.Abs(MidDist - PointPointDist(X1, Y1, X2, Y2) / 2) <= 0.0001) Then
+                Rr = MidDist
                 Ox = (X1 + X2) / 2
                 Oy = (Y1 + Y2) / 2
             Else

@@ -109,7 +109,6 @@ Public Class ConvertExcelForm
                 MessageBox.Show("エクセルファイルにアクセスできません。" & vbLf & "ファイルを開いている場合は閉じてから実行してください。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ' This path, like an exception later in the function, makes ReadExcelFile return
                 ' False, and with it makes Activated report Abort.
-                c1XLBook1.Dispose()
                 Return (False)
             End Try
 
@@ -175,12 +174,11 @@ Public Class ConvertExcelForm
 
             End If
 
-            c1XLBook1.Dispose()
-
         Catch ex As Exception
-            c1XLBook1.Dispose()
             MessageBox.Show(ex.Message)
             Return (False)
+        Finally
+            c1XLBook1.Dispose()
         End Try
 
         result = True

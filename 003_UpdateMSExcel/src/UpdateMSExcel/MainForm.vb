@@ -421,16 +421,14 @@ Public Class MainForm
         RetWindow = constFoam.ShowDialog()
         ' ReadDataForm is disposed whatever the dialog returns; the conversion runs only when it
         ' returns OK. Any other result still returns True.
+        constFoam.Dispose()
+        constFoam = Nothing
         If RetWindow = DialogResult.OK Then
-            constFoam.Dispose()
-            constFoam = Nothing
 
             '5-1-1 ELU 
             Dim ret As Boolean
             ret = ConvertSR.Convert_new()
 
-        Else
-            constFoam.Dispose()
         End If
         Return True
     End Function
@@ -551,12 +549,8 @@ Public Class MainForm
         Dim constFoam As New ConvertExcelForm
         RetWindow = constFoam.ShowDialog()
         ' The form is disposed whatever it returns.
-        If RetWindow = DialogResult.OK Then
-            constFoam.Dispose()
-            constFoam = Nothing
-        Else
-            constFoam.Dispose()
-        End If
+        constFoam.Dispose()
+        constFoam = Nothing
 
     End Function
 End Class

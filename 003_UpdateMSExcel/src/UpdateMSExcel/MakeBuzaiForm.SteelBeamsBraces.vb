@@ -248,19 +248,7 @@ Partial Public Class MakeBuzaiForm
 
 
             Case "KABEGHAI"
-
-
-                Dim ujSin As Double = 0
-                Dim ujCor As Double = 0
-                ujSin = SinEx - SinSx
-                ujCor = SinEy - SinSy
-                ' In this branch AGhiRec, called after this test, sets the Heichi that
-                ' indexes KABEhai.
-                If ujSin >= ujCor Then
-                    Heichi = 0
-                Else
-                    Heichi = 1
-                End If
+                ' AGhiRec gives the direction Heichi of the record itself, which indexes KABEhai.
                 ScadTool.AGhiRec(HaiRec, Hz, Hx, YukaZ, Heichi)
                 '
                 SIRCADdata.KABEH = SIRCADdata.KABEhai(Hz, Hx, YukaZ, Heichi)

@@ -293,8 +293,6 @@ Partial Public Class SIRCADReadHAI
                             SIRCADdata.XWhai(j, i).Space = MyboxLib.NoSpc(ScadTool.FileGetString(FN, 21, kLOC, True))
                         Next i
                     Next j
-
-                    FileClose(FN)
                 End If
 
                 ' Also reached when the file is absent, leaving only XWhai(0, 0) and XWnum(0).
