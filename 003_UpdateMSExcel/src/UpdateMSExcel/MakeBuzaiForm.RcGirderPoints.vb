@@ -464,6 +464,8 @@ Jump1:
                     Danmen(3).LDD = SIRCADdata.RGS.CDD
                     Danmen(3).RBB = SIRCADdata.RGS.LBB
                     Danmen(3).RDD = SIRCADdata.RGS.LDD
+                    Danmen(2).Length = SIRCADdata.RGS.RLL
+                    Danmen(3).Length = SIRCADdata.RGS.LLL
                 ElseIf Va_haiti2 = False And Va_haiti = True Then
                     strOCI = "OCI"
                     '始端のリセット
@@ -488,6 +490,8 @@ Jump1:
                     Danmen(3).LDD = SIRCADdata.RGS.CDD
                     Danmen(3).RBB = SIRCADdata.RGS.LBB
                     Danmen(3).RDD = SIRCADdata.RGS.LDD
+                    Danmen(2).Length = SIRCADdata.RGS.LLL
+                    Danmen(3).Length = SIRCADdata.RGS.LLL
                 End If
 
             Else
