@@ -46,5 +46,14 @@ Public Class JobTests
         End Using
         Assert.Equal({"データを読み込めませんでした！！！"}, seen)
         File.Open(kei001, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+
+        ' A detail file cut short after its count stops the read with the same message.
+        Dim truncated As New TestJob()
+        File.WriteAllBytes(Path.Combine(truncated.Job, "$Detail2_Col.job"), New TestJob.Rec().Pad(32).I32(1).ToArray())
+        seen.Clear()
+        Using dialogs As New Dialogs(Sub(f, text) If f.GetType().Name = "MessageBoxForm" Then seen.Add(text) : Dialogs.Click(f, "OK"))
+            MainForm.Convert_SircadData(truncated.JobPath)
+        End Using
+        Assert.Equal({"データを読み込めませんでした！！！"}, seen)
     End Sub
 End Class
