@@ -36,24 +36,20 @@ Public Class JobTests
             Assert.Equal({5, 1}, {BitConverter.ToInt32(header, 2), BitConverter.ToInt32(header, 8)})
         Next
 
-        ' A header file that cannot be read stops the read with a message and is closed again.
+        ' A header file that cannot be read, or a detail file cut short after its count, stops the
+        ' read with a message; the header file is closed again.
         Dim broken As New TestJob()
         Dim kei001 As String = Path.Combine(broken.Job, "KEI001.job")
         File.WriteAllLines(kei001, {"test job", "two"})
-        Dim seen As New List(Of String)
-        Using dialogs As New Dialogs(Sub(f, text) If f.GetType().Name = "MessageBoxForm" Then seen.Add(text) : Dialogs.Click(f, "OK"))
-            MainForm.Convert_SircadData(broken.JobPath)
-        End Using
-        Assert.Equal({"データを読み込めませんでした！！！"}, seen)
-        File.Open(kei001, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
-
-        ' A detail file cut short after its count stops the read with the same message.
         Dim truncated As New TestJob()
         File.WriteAllBytes(Path.Combine(truncated.Job, "$Detail2_Col.job"), New TestJob.Rec().Pad(32).I32(1).ToArray())
-        seen.Clear()
-        Using dialogs As New Dialogs(Sub(f, text) If f.GetType().Name = "MessageBoxForm" Then seen.Add(text) : Dialogs.Click(f, "OK"))
-            MainForm.Convert_SircadData(truncated.JobPath)
-        End Using
-        Assert.Equal({"データを読み込めませんでした！！！"}, seen)
+        For Each brokenJob As TestJob In {broken, truncated}
+            Dim seen As New List(Of String)
+            Using dialogs As New Dialogs(Sub(f, text) If f.GetType().Name = "MessageBoxForm" Then seen.Add(text) : Dialogs.Click(f, "OK"))
+                MainForm.Convert_SircadData(brokenJob.JobPath)
+            End Using
+            Assert.Equal({"データを読み込めませんでした！！！"}, seen)
+        Next
+        File.Open(kei001, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
     End Sub
 End Class
